@@ -1,0 +1,448 @@
+Imports Microsoft.VisualBasic.Compatibility
+
+Module wmsnss
+
+    Public Project As libStreamstatsDB.nssProject
+    Public Scenario As libStreamstatsDB.nssScenario
+
+#Region " NSS_INPUT_FILE description "
+    '---------------------------------------------------
+    '  User: newstate     <Sting>  (State name)
+    '  TF:   <boolean> regression is metric (True) or english (False)
+    '  TF:   <boolean> urban
+    '  res
+    '  User: newregion
+    '  STR:  region name
+    '  Numeric: urban percent
+    '  TF: urban needs rural
+    '  User: newparam
+    '  STR: parametercode
+    '  numeric: value
+    '  User: endregion
+    '  User: endstate
+    'Example
+    '  newstate
+    '  Alabama
+    '  AL
+    '  True
+    '  False
+    '  49.095310
+    '  False
+    '  newregion
+    '  Alabama
+    '  0
+    '  0
+    '  endstate
+    'newparam
+    'PK4CP-90
+    '49.095310
+    '-------------------------------------------------
+    'Main entry point for command line utility.
+    ' FileName is whole file path
+    'use command line to run WMSNSS program.
+    'Code the commands to run a model from WMS as follows:
+    'must pass through the ID flag on the file name
+    'make sure batch file has CD to the directory in which it is running.
+    'make sure these calls pass a relative path to the input file name.
+    'and that the output file, in the case of 2 files is the input file
+    'name with .out added at the end.
+    'exe -load %ID% 
+    'exe -xml %ID% 
+    'IN EACH CASE THE FILE ARGS MUST BE SPECIFIED, THE EXE ASSUMES
+    'A DEFAULT NSS PARAMETER SET AND MUST COPY THE NSS.MDF FILE INTO
+    'THE CURRENT DIRECTORY.
+#End Region
+
+    Public Sub Main()
+
+        Dim TakeMetric As Boolean
+        Dim ProduceMetric As Boolean
+        Dim TakeUrban As Boolean
+        Dim Doable As Boolean
+        Dim ReportWeights As Boolean 'report weights to be determined later,
+        'when it is cetrtain that the model has taken care of regression case outputs.
+        'This is needed because we now allow users to label some years as "Not Used" for regression
+        'as a state-specific condition
+        Dim AreaSQMI As Double
+        Dim GageDischargeWTD As Double
+        Dim Dischargesamp() As Double
+        Dim PUnits As Double
+        Dim ArgLength As Short 'length of argument after modeltype
+        Dim FileNum As Short
+        Dim RegCrippen As Integer
+        Dim NumberOfRows As Integer
+        Dim NumberOfYears As Integer
+        Dim CurScenario As Integer
+        Dim Window As String
+        Dim LoadTyp As String
+        Dim AppDB As String
+        Dim InputFile As String 'inputfile name
+        Dim Regress As String
+        Dim Temp As String 'output file name
+        Dim Param As String
+        Dim RegName As String
+        Dim WeightGage() As String
+        Dim NSMSTr As String
+        Dim StateName As String
+        Dim TypeStr As String
+        Dim Abbrev As String
+        Dim FilToClose As String
+        Dim ws As String 'Changes needed to read in new project type format.
+
+        Dim Parameter As libStreamstatsDB.nssParameter
+        Dim Region As libStreamstatsDB.nssRegion
+
+        '-------------------------------------------------
+        'THis routine can do one of two basic things to read in a project
+        'and then run a scanario. Either:
+        'or
+        'Get the name of the state to run from the NSS Library, create
+        'a scenario and run it
+        '------------------------------------------------
+
+        ' DB Check to see if something special is done with regards to the database
+        Dim UsingDefaultDB As Boolean = False
+        Dim DefaultDB As String = ""
+
+        ReportWeights = False
+
+        '-----------------------------------------------
+        'main program starts here
+        '----------------------------------------------
+        Window = Command()
+        Window = Trim(Window)
+        ArgLength = CShort(Len(Window))
+        ' An empty command line does nothing and shows no message.
+        If ArgLength <> 0 Then
+
+            ' Both flags are exactly five characters. The rest is the project path without an
+            ' extension; for example, -runp "C:\proj\basin" reads C:\proj\basin.inp and writes
+            ' C:\proj\basin.tmp.
+            LoadTyp = Mid(Window, 1, 5)
+            ' get rid of the command line flag
+            Window = Mid(Window, 6)
+            Window = Window.Replace("""", "").Trim
+
+            ' Flag comparison is case-insensitive.
+            LoadTyp = LCase(LoadTyp)
+            Select Case LoadTyp
+
+                Case "-load"
+                    ' Grab the default DB name
+                    AppDB = My.Application.Info.DirectoryPath & "\NSS_v6.mdb"
+                    ' The project object comes from a registered library; if it cannot be created,
+                    ' there is nothing to list.
+                    Try
+                        Project = New libStreamstatsDB.nssProject
+                    Catch ex As Exception
+                        MsgBox("Error: Make sure the StreamStats library DLL (libStreamStatsDB.dll) is registered using regsvr32. This would normally be done in the WMS installation.")
+                        Exit Sub
+                    End Try
+
+                    Try
+                        ' The database is looked for next to the executable first. Only if that
+                        ' load fails is it copied into the project folder and loaded from there.
+                        Project.LoadNSSdatabase(AppDB)
+                    Catch ex As Exception
+                        ' Try to get the user to copy the nss_v6.mdb to the project folder
+                        Dim separator As Char() = "\/".ToCharArray
+                        ' Window must contain a directory separator here. The database is copied
+                        ' beside the project file; for example, C:\proj\basin gives
+                        ' C:\proj\NSS_v6.mdb.
+                        DefaultDB = Window.Substring(0, Window.LastIndexOfAny(separator))
+                        DefaultDB &= "\NSS_v6.mdb"
+                        Try
+                            FileCopy(AppDB, DefaultDB)
+                            Project.LoadNSSdatabase(DefaultDB)
+                        Catch ex2 As Exception
+                            MsgBox("Error: Make sure the NSS database file (NSS_v6.mdb) is located in the same directory as your wmsnss.exe file.")
+                            Exit Sub
+                        End Try
+
+                        UsingDefaultDB = True
+                    End Try
+
+
+                    Project.XML = "<NSSproject name=""Unnamed"" username="""" state=""01"" metric=""False"" currentrural=""0"" currenturban=""0""></NSSproject>" 'to satisfy Project.xml.set().
+
+                    Temp = Window & ".tmp"
+                    FileNum = CShort(FreeFile())
+
+                    FileOpen(FileNum, Temp, OpenMode.Output)
+
+                    For NumberOfRows = 0 To Project.DB.States.Count - 1
+
+                        ' WriteLine writes comma-separated fields with strings in quotes, which
+                        ' the caller reads back as one record per line.
+                        WriteLine(FileNum, "newstate", Project.DB.States(NumberOfRows).Name, Project.DB.States(NumberOfRows).Abbrev, Project.DB.States(NumberOfRows).code)
+                        For Each Region In Project.DB.States(NumberOfRows).Regions
+
+                            WriteLine(FileNum, "newregion", Region.Name, _
+                                            VB6.Format(Region.Urban), _
+                                            VB6.Format(Region.UrbanNeedsRural))
+
+                            For Each Parameter In Region.Parameters
+                                WriteLine(FileNum, "newparam", _
+                                         Parameter.NSSName, _
+                                         Parameter.Abbrev, _
+                                         Parameter.Units.Label(False), _
+                                         Parameter.GetMin(False), _
+                                         Parameter.GetMax(False), _
+                                         Parameter.Units.Label(True), _
+                                         Parameter.GetMin(True), _
+                                         Parameter.GetMax(True))
+                            Next
+
+                            WriteLine(FileNum, "endregion")
+                        Next
+
+                        ' The national urban region is appended to every state's block, after that
+                        ' state's own regions.
+                        WriteLine(FileNum, "newregion", Project.NationalUrban.Name, _
+                                            VB6.Format(Project.NationalUrban.Urban), _
+                                            VB6.Format(Project.NationalUrban.UrbanNeedsRural))
+
+                        For Each Parameter In Project.NationalUrban.Parameters
+                            WriteLine(FileNum, "newparam", _
+                                     Parameter.NSSName, _
+                                     Parameter.Abbrev, _
+                                     Parameter.Units.Label(False), _
+                                     Parameter.GetMin(False), _
+                                     Parameter.GetMax(False), _
+                                     Parameter.Units.Label(True), _
+                                     Parameter.GetMin(True), _
+                                     Parameter.GetMax(True))
+                        Next
+                        WriteLine(FileNum, "endregion")
+
+                        WriteLine(FileNum, "endstate")
+
+                    Next
+
+                    FileClose(FileNum)
+
+                Case "-runp"
+                    ' Grab the default DB name
+                    AppDB = My.Application.Info.DirectoryPath & "\NSS_v6.mdb"
+                    Project = New libStreamstatsDB.nssProject
+
+
+                    Try
+                        Project.LoadNSSdatabase(AppDB)
+                    Catch ex As Exception
+                        ' Try to get the user to copy the nss_v6.mdb to the project folder
+                        Dim separator As Char() = "\/".ToCharArray
+                        DefaultDB = Window.Substring(0, Window.LastIndexOfAny(separator))
+                        DefaultDB &= "\NSS_v6.mdb"
+                        Try
+                            FileCopy(AppDB, DefaultDB)
+                            Project.LoadNSSdatabase(DefaultDB)
+                        Catch ex2 As Exception
+                            MsgBox("Error: Make sure the NSS database file (NSS_v6.mdb) is located in the same directory as your wmsnss.exe file.")
+                            Exit Sub
+                        End Try
+
+                        UsingDefaultDB = True
+                    End Try
+
+
+                    ' ProduceMetric is still False here, so Doable starts True. Without a newstate
+                    ' record, the rural results are written.
+                    Doable = Not ProduceMetric
+                    ' -1 means no regcrippenbue record was read, and the scenario keeps its own
+                    ' value.
+                    RegCrippen = -1
+
+                    InputFile = Window & ".inp" 'inputfile name
+                    FileNum = CShort(FreeFile())
+
+                    FileOpen(FileNum, InputFile, OpenMode.Input)
+
+                    ' The project XML is built as one string while records arrive. This opening
+                    ' tag stays unclosed until newstate adds the state attributes and ">", so
+                    ' newstate must be the first record.
+                    ws = "<NSSproject name=""Unnamed"" username="""" " 'changed to hold new project type.
+
+                    While Not EOF(FileNum)
+
+                        Input(FileNum, TypeStr)
+                        Select Case TypeStr
+
+                            Case "newstate"
+                                Input(FileNum, StateName)
+                                Input(FileNum, NSMSTr)
+                                Input(FileNum, Abbrev)
+                                Input(FileNum, AreaSQMI)
+                                Input(FileNum, Regress)
+                                ' The field names do not match their use here: the second field
+                                ' (NSMSTr) turns on rural output, the third (Abbrev) turns on
+                                ' urban output, the fourth is the area written to each scenario,
+                                ' and the fifth (Regress) sets the metric attribute. Only the
+                                ' exact text "True" counts as true.
+                                Doable = NSMSTr = "True"
+                                ProduceMetric = Abbrev = "True"
+                                TakeMetric = Regress = "True"
+                                ' When both rural and urban are on, the rural scenario opens
+                                ' first, and a later newregion whose flag is True closes it and
+                                ' opens the urban one. Urban alone opens the urban scenario
+                                ' directly. When neither is on, a rural scenario is still opened.
+                                If Doable And ProduceMetric Then
+                                    ws = ws & "state=""" & StateName & """ metric=""" & VB6.Format(TakeMetric) & """ currentrural=""1"" currenturban=""1"">" & _
+                                    "<NSSScenario name=""Rural 1"" urban=""False"" area=""" & VB6.Format(AreaSQMI) & """>"
+
+                                ElseIf ProduceMetric Then
+                                    ws = ws & "state=""" & StateName & """ metric=""" & VB6.Format(TakeMetric) & """ currentrural=""0"" currenturban=""1"">" & _
+                                    "<NSSScenario name=""Urban 1"" urban=""True"" area=""" & VB6.Format(AreaSQMI) & """>"
+                                Else
+                                    ws = ws & "state=""" & StateName & """ metric=""" & VB6.Format(TakeMetric) & """ currentrural=""1"" currenturban=""0"">" & _
+                                    "<NSSScenario name=""Rural 1"" urban=""False"" area=""" & VB6.Format(AreaSQMI) & """>"
+                                End If
+                            Case "newregion"
+                                Input(FileNum, RegName)
+                                Input(FileNum, FilToClose)
+                                TakeUrban = FilToClose = "True"
+                                If TakeUrban Then
+                                    ' This closes the open scenario and starts the urban one,
+                                    ' linked to "Rural 1" by ruralname. Regions listed before this
+                                    ' record belong to the rural scenario, and this one and later
+                                    ' ones belong to the urban scenario.
+                                    ws = ws & "</NSSScenario><NSSScenario name=""Urban 1"" ruralname=""Rural 1"" urban=""True"" area=""" & VB6.Format(AreaSQMI) & """>"
+                                End If
+                                ' The tag is left open so that newparameter records can append
+                                ' attributes; endregion closes it with "/>".
+                                ws = ws & "<NSSRegion name=""" & RegName & """"
+                            Case "newparameter"
+                                Input(FileNum, Param)
+                                Input(FileNum, PUnits)
+                                ' The parameter code becomes an XML attribute name. For example,
+                                ' code DRNAREA with value 12.5 adds DRNAREA="12.5". Parameter
+                                ' records in the input file use the keyword "newparameter".
+                                ws = ws & " " & Param & "=""" & VB6.Format(PUnits) & """"
+                            Case "endregion"
+                                ws = ws & "/>"
+                            Case "endstate"
+                                ' This closes both the scenario and the project, so one input file
+                                ' holds one state.
+                                ws = ws & "</NSSScenario></NSSproject>"
+                            Case "regcrippenbue"
+                                Input(FileNum, RegCrippen)
+                            Case "weighteddischarges"
+                                ' Record layout: a count, then gaged years shared by every entry,
+                                ' then that many pairs of code and discharge.
+                                Input(FileNum, NumberOfYears)
+                                Input(FileNum, GageDischargeWTD)
+                                ' A count of zero or less reads no pairs and leaves weighting off.
+                                If NumberOfYears > 0 Then
+                                    ReportWeights = True
+                                    ' ReDim gives NumberOfYears + 1 slots; only slots 0 to
+                                    ' NumberOfYears - 1 are filled and used.
+                                    ReDim WeightGage(NumberOfYears)
+                                    ReDim Dischargesamp(NumberOfYears)
+
+                                    For CurScenario = 0 To NumberOfYears - 1
+                                        Input(FileNum, WeightGage(CurScenario))
+                                        ' Each code is stored with a "PK" prefix, so input "100"
+                                        ' becomes "PK100". That is the key passed to SetGagedYears
+                                        ' and SetGagedValue.
+                                        WeightGage(CurScenario) = "PK" & WeightGage(CurScenario)
+                                        Input(FileNum, Dischargesamp(CurScenario))
+
+                                    Next CurScenario
+                                End If
+                            ' The loop keeps going after this message, so the rest of a bad record
+                            ' is read as keywords and may raise more messages.
+                            Case Else
+                                MsgBox("Error in NSS Input File.")
+                        End Select
+                    End While
+                    FileClose(FileNum)
+                    '---------------------------------------------------
+                    Project.XML = ws
+
+                    Temp = Window & ".tmp" 'output file name
+
+                    FileNum = CShort(FreeFile())
+
+                    FileOpen(FileNum, Temp, OpenMode.Output)
+                    If Doable Then
+                        Scenario = Project.RuralScenarios(0)
+
+                        If RegCrippen <> -1 Then
+                            Scenario.RegCrippenBue = RegCrippen
+                        End If
+                        ' Weights are set before WeightedDischarges is read, so the output
+                        ' reflects them. They are applied only to the rural scenario.
+                        If ReportWeights Then
+                            Scenario.Weight.WeightType = 1
+                            For CurScenario = 0 To NumberOfYears - 1
+                                Scenario.Weight.SetGagedYears(WeightGage(CurScenario), GageDischargeWTD)
+                                Scenario.Weight.SetGagedValue(WeightGage(CurScenario), Dischargesamp(CurScenario))
+                            Next CurScenario
+
+                        End If
+                        WriteLine(FileNum, "ruralresults")
+                        ' Each array is written as a keyword with its element count, followed by
+                        ' one value per line. For example, UBound 5 gives a count of 6.
+                        WriteLine(FileNum, "discharges", UBound(Scenario.WeightedDischarges) + 1)
+
+                        For NumberOfRows = 0 To UBound(Scenario.WeightedDischarges)
+
+                            WriteLine(FileNum, VB6.Format(Scenario.WeightedDischarges(NumberOfRows)))
+
+                        Next
+
+                        WriteLine(FileNum, "intervals", UBound(Scenario.Intervals) + 1)
+                        For NumberOfRows = 0 To UBound(Scenario.Intervals)
+                            WriteLine(FileNum, VB6.Format(Scenario.Intervals(NumberOfRows)))
+                        Next
+
+                        WriteLine(FileNum, "equivalentyears", UBound(Scenario.EquivalentYears) + 1)
+
+                        For NumberOfRows = 0 To UBound(Scenario.EquivalentYears)
+
+                            WriteLine(FileNum, VB6.Format(Scenario.EquivalentYears(NumberOfRows)))
+                        Next
+
+                        ' The estimate string is free text, so marker lines bound it for the
+                        ' reader.
+                        WriteLine(FileNum, "estimatestring")
+                        WriteLine(FileNum, Scenario.EstimateString)
+                        WriteLine(FileNum, "endestimatestring")
+
+                    End If
+                    If ProduceMetric Then
+                        Scenario = Project.UrbanScenarios(1)
+
+                        WriteLine(FileNum, "urbanresults")
+                        WriteLine(FileNum, "discharges", UBound(Scenario.WeightedDischarges) + 1)
+
+                        For NumberOfRows = 0 To UBound(Scenario.WeightedDischarges)
+                            WriteLine(FileNum, VB6.Format(Scenario.WeightedDischarges(NumberOfRows)))
+                        Next
+
+                        WriteLine(FileNum, "intervals", UBound(Scenario.Intervals) + 1)
+                        For NumberOfRows = 0 To UBound(Scenario.Intervals)
+
+                            WriteLine(FileNum, VB6.Format(Scenario.Intervals(NumberOfRows)))
+
+                        Next
+
+                        WriteLine(FileNum, "equivalentyears", UBound(Scenario.EquivalentYears) + 1)
+                        For NumberOfRows = 0 To UBound(Scenario.EquivalentYears)
+                            WriteLine(FileNum, VB6.Format(Scenario.EquivalentYears(NumberOfRows)))
+                        Next
+
+                        WriteLine(FileNum, "estimatestring")
+                        WriteLine(FileNum, Scenario.EstimateString)
+                        WriteLine(FileNum, "endestimatestring")
+
+                    End If
+
+                    FileClose(FileNum)
+                Case Else
+                    MsgBox("Error: The command line arguments are incorrect.")
+            End Select
+        End If
+    End Sub
+
+End Module
