@@ -58,11 +58,11 @@ Public Class Form1
         ' support until we get this all coordinated again
         Dim line As String
         Dim reader As StreamReader
-        ' The switch is always read from the first seven characters and the path from the eighth
-        ' on, so "-launch C:\p.txt" splits into "-launch" and "C:\p.txt".
-        Dim wsArgument As String = Mid(arguments, 1, 7) 'p3  
+        ' The switch ends at the first space and the path follows it, so "-launch C:\p.txt"
+        ' splits into "-launch" and "C:\p.txt", "-ncdc C:\p.txt" into "-ncdc" and "C:\p.txt".
+        Dim wsArgument As String = Split(arguments, " ")(0) 'p3  
         Dim file As String
-        file = Mid(arguments, 8)
+        file = Mid(arguments, Len(wsArgument) + 1)
         file = Trim(file)
         line = file
         ' The parameter file is opened before the switch is checked, so a bad path throws here
@@ -130,10 +130,10 @@ Public Class Form1
             ' set server
             Dim WikiBoundaries() As String
 
-            ' Any value containing "http" fetches the fixed catalog address below, and the value
+            ' Any value containing "http" fetches the catalog address of the settings, and the value
             ' itself is ignored. Any other value is read as a local catalog file.
             If url.Contains("http") Then
-                Dim quadXMLSite As String = "http://webservices.gisdata.example/WebServiceCatalog"
+                Dim quadXMLSite As String = My.Settings.WebServiceCatalog
                 Dim request As WebRequest = WebRequest.Create(quadXMLSite)
                 Dim response As HttpWebResponse = request.GetResponse()
                 Dim stream As Stream = response.GetResponseStream()
@@ -313,7 +313,7 @@ Public Class Form1
             If Not foundWebService Then
                 ' web service not found
                 ' display error message
-                Dim errMess As String = "No " + webService + " data is available. Make sure " + webService + " data is available on the web service server at http://webservices.gisdata.example/WebServiceCatalog." + vbNewLine
+                Dim errMess As String = "No " + webService + " data is available. Make sure " + webService + " data is available on the web service server at " + My.Settings.WebServiceCatalog + "." + vbNewLine
                 My.Computer.FileSystem.WriteAllText(errFile, errMess, True)
             End If
         Catch ex As Threading.ThreadAbortException

@@ -43,6 +43,15 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://webservices.gisdata.example/WebServiceCatalog")>  _
+        Public ReadOnly Property WebServiceCatalog() As String
+            Get
+                Return CType(Me("WebServiceCatalog"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
