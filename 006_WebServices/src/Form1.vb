@@ -279,7 +279,8 @@ Public Class Form1
                                                 Dim webClientTitle As String = "An error occured in downloading the "
                                                 webClientTitle += webService
                                                 webClientTitle += " data. "
-                                                If TypeOf ex Is WebException Then
+                                                ' Mono hands an abort on as a WebException: Cancel shows no message.
+                                                If TypeOf ex Is WebException And (Thread.CurrentThread.ThreadState And ThreadState.AbortRequested) = 0 Then
                                                     Dim webClientMessage As String = "Unable to download file " + _
                                                        url2 + " to " + outputFile + ". Please check your internet connection. If the problem persists, please contact technical support."
                                                     webClientMessage += "  More information: " + ex.ToString()
