@@ -89,11 +89,10 @@ Module dsslib
         ' An empty command line does nothing and writes no output file.
         If intCMDLen <> 0 Then '----------------------Exit if no data
 
-            ' The option is exactly the first seven characters and the file path starts at the
-            ' eighth. A five-character option such as "-load" therefore needs two spaces after it,
-            ' while "-loadts c:\in.txt" splits cleanly into "-loadts" and "c:\in.txt".
-            Text2 = Mid(g_Cmd, 1, 7) 'command-line option
-            g_Cmd = Mid(g_Cmd, 8)
+            ' The option ends at the first space and the file path follows it, so "-load c:\in.txt"
+            ' splits into "-load" and "c:\in.txt", as "-loadts c:\in.txt" does into "-loadts".
+            Text2 = Mid(g_Cmd, 1, InStr(g_Cmd & " ", " ")) 'command-line option
+            g_Cmd = Mid(g_Cmd, Len(Text2) + 1)
 
             g_Cmd = Trim(g_Cmd)
             Text2 = Trim(Text2)
