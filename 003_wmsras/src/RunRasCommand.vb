@@ -562,7 +562,7 @@ proc_exit:
     '
     '*****************************************************************************
     Private Sub KillExistingWmsRasProcesses()
-        Dim myProcesses() As Process = Diagnostics.Process.GetProcesses()
+        Dim myProcesses() As Process = Diagnostics.Process.GetProcessesByName("wmsras")
         Dim proc As Process
         For Each proc In myProcesses
             ' The name is compared without regard to case, and the current process is skipped so
