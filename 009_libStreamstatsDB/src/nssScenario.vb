@@ -511,8 +511,8 @@ Public Class nssScenario
                                     ' This reads the per-region discharge stored by Discharges for
                                     ' the same return index, so Discharges must have run on the
                                     ' same return set.
-                                    xPredinterval(0, lReturnIndex) += (1 / SEqo) * (lCurRegion.Discharges.Item(lReturnIndex) / CurDepVar.BCF) * lCurRegion.UserParms.Item(0).GetValue(Project.Metric)
-                                    xPredinterval(1, lReturnIndex) += SEqo * (lCurRegion.Discharges.Item(lReturnIndex) / CurDepVar.BCF) * lCurRegion.UserParms.Item(0).GetValue(Project.Metric)
+                                    xPredinterval(0, lReturnIndex) += (1 / SEqo) * (lCurRegion.Discharges.ItemByKey(lReturnIndex) / CurDepVar.BCF) * lCurRegion.UserParms.Item(0).GetValue(Project.Metric)
+                                    xPredinterval(1, lReturnIndex) += SEqo * (lCurRegion.Discharges.ItemByKey(lReturnIndex) / CurDepVar.BCF) * lCurRegion.UserParms.Item(0).GetValue(Project.Metric)
                                 End If
                             End If
                         Next
@@ -1215,6 +1215,7 @@ Public Class nssScenario
                                 IntervalDischarge(ReturnIndex) = pNaN
                             Else
                                 ModelParser = New clsMathParser
+                                temp0 = 0 'an equation that can't be parsed gives 0, so a missing 500-year value is extrapolated
                                 If ModelParser.StoreExpression(CurDepVar.Equation) Then 'Equation could be parsed
                                     If ProbEqtn AndAlso UsePredInts Then
                                         ReDim lX(ModelParser.VarTop)
@@ -1324,7 +1325,7 @@ Public Class nssScenario
                         End If
                     Else
                         IntervalDischarge(ReturnIndex) = pNaN
-                        If UsePredInts Then
+                        If ProbEqtn AndAlso UsePredInts Then
                             pSavePredInts(0, ReturnIndex) = pNaN
                             pSavePredInts(1, ReturnIndex) = pNaN
                         End If

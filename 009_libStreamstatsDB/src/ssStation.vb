@@ -20,7 +20,8 @@ Public Class ssStation
     Public HUCCode As String
     Public CountyCode As String 'The FIPS 5 digit Code
     Public MCDCode As String
-    Public Statebasin As String
+    Public Statebasin As ssStateBasin
+    Public StatebasinCode As String
     Public County As ssCounty
     Public MCD As ssMCD
     Public HUC As ssHUC
@@ -157,7 +158,7 @@ Public Class ssStation
             ValueFromField(aStationRecordset, StateCode, FieldIndex(aStationRecordset, "StateCode"))
             ValueFromField(aStationRecordset, CountyCode, FieldIndex(aStationRecordset, "CountyCode"))
             ValueFromField(aStationRecordset, HUCCode, FieldIndex(aStationRecordset, "HUC"))
-            ValueFromField(aStationRecordset, Statebasin, FieldIndex(aStationRecordset, "StateBasin", "StatebasinCode"))
+            ValueFromField(aStationRecordset, StatebasinCode, FieldIndex(aStationRecordset, "StateBasin", "StatebasinCode"))
             ValueFromField(aStationRecordset, HCDN, FieldIndex(aStationRecordset, "HCDN2009", "HCDN"))
             ValueFromField(aStationRecordset, StationMd, FieldIndex(aStationRecordset, "Station_md"))
 
