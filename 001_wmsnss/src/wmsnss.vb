@@ -383,24 +383,24 @@ Module wmsnss
                         WriteLine(FileNum, "ruralresults")
                         ' Each array is written as a keyword with its element count, followed by
                         ' one value per line. For example, UBound 5 gives a count of 6.
-                        WriteLine(FileNum, "discharges", UBound(Scenario.WeightedDischarges) + 1)
+                        WriteLine(FileNum, "discharges", UBound(Scenario.WeightedDischarges(Scenario.AllDepVars)) + 1)
 
-                        For NumberOfRows = 0 To UBound(Scenario.WeightedDischarges)
+                        For NumberOfRows = 0 To UBound(Scenario.WeightedDischarges(Scenario.AllDepVars))
 
-                            WriteLine(FileNum, VB6.Format(Scenario.WeightedDischarges(NumberOfRows)))
+                            WriteLine(FileNum, VB6.Format(Scenario.WeightedDischarges(Scenario.AllDepVars)(NumberOfRows)))
 
                         Next
 
-                        WriteLine(FileNum, "intervals", UBound(Scenario.Intervals) + 1)
-                        For NumberOfRows = 0 To UBound(Scenario.Intervals)
-                            WriteLine(FileNum, VB6.Format(Scenario.Intervals(NumberOfRows)))
+                        WriteLine(FileNum, "intervals", UBound(Scenario.Intervals(Scenario.AllDepVars)) + 1)
+                        For NumberOfRows = 0 To UBound(Scenario.Intervals(Scenario.AllDepVars))
+                            WriteLine(FileNum, VB6.Format(Scenario.Intervals(Scenario.AllDepVars)(NumberOfRows)))
                         Next
 
-                        WriteLine(FileNum, "equivalentyears", UBound(Scenario.EquivalentYears) + 1)
+                        WriteLine(FileNum, "equivalentyears", UBound(Scenario.EquivalentYears(Scenario.AllDepVars)) + 1)
 
-                        For NumberOfRows = 0 To UBound(Scenario.EquivalentYears)
+                        For NumberOfRows = 0 To UBound(Scenario.EquivalentYears(Scenario.AllDepVars))
 
-                            WriteLine(FileNum, VB6.Format(Scenario.EquivalentYears(NumberOfRows)))
+                            WriteLine(FileNum, VB6.Format(Scenario.EquivalentYears(Scenario.AllDepVars)(NumberOfRows)))
                         Next
 
                         ' The estimate string is free text, so marker lines bound it for the
@@ -411,25 +411,25 @@ Module wmsnss
 
                     End If
                     If ProduceMetric Then
-                        Scenario = Project.UrbanScenarios(1)
+                        Scenario = Project.UrbanScenarios(0)
 
                         WriteLine(FileNum, "urbanresults")
-                        WriteLine(FileNum, "discharges", UBound(Scenario.WeightedDischarges) + 1)
+                        WriteLine(FileNum, "discharges", UBound(Scenario.WeightedDischarges(Scenario.AllDepVars)) + 1)
 
-                        For NumberOfRows = 0 To UBound(Scenario.WeightedDischarges)
-                            WriteLine(FileNum, VB6.Format(Scenario.WeightedDischarges(NumberOfRows)))
+                        For NumberOfRows = 0 To UBound(Scenario.WeightedDischarges(Scenario.AllDepVars))
+                            WriteLine(FileNum, VB6.Format(Scenario.WeightedDischarges(Scenario.AllDepVars)(NumberOfRows)))
                         Next
 
-                        WriteLine(FileNum, "intervals", UBound(Scenario.Intervals) + 1)
-                        For NumberOfRows = 0 To UBound(Scenario.Intervals)
+                        WriteLine(FileNum, "intervals", UBound(Scenario.Intervals(Scenario.AllDepVars)) + 1)
+                        For NumberOfRows = 0 To UBound(Scenario.Intervals(Scenario.AllDepVars))
 
-                            WriteLine(FileNum, VB6.Format(Scenario.Intervals(NumberOfRows)))
+                            WriteLine(FileNum, VB6.Format(Scenario.Intervals(Scenario.AllDepVars)(NumberOfRows)))
 
                         Next
 
-                        WriteLine(FileNum, "equivalentyears", UBound(Scenario.EquivalentYears) + 1)
-                        For NumberOfRows = 0 To UBound(Scenario.EquivalentYears)
-                            WriteLine(FileNum, VB6.Format(Scenario.EquivalentYears(NumberOfRows)))
+                        WriteLine(FileNum, "equivalentyears", UBound(Scenario.EquivalentYears(Scenario.AllDepVars)) + 1)
+                        For NumberOfRows = 0 To UBound(Scenario.EquivalentYears(Scenario.AllDepVars))
+                            WriteLine(FileNum, VB6.Format(Scenario.EquivalentYears(Scenario.AllDepVars)(NumberOfRows)))
                         Next
 
                         WriteLine(FileNum, "estimatestring")

@@ -548,7 +548,7 @@ Public Class nssScenario
         For Each CurRegion As userRegion In pUserRegions
             For Each CurDepVar As nssDepVar In CurRegion.Region.DepVars
                 DepVarNames.Increment(CurDepVar.Name)
-                DepVarIndex.Increment(CurDepVar.Name, CurDepVar.OrderIndex)
+                If Not DepVarIndex.Keys.Contains(CurDepVar.Name) Then DepVarIndex.Add(CurDepVar.Name, CurDepVar.OrderIndex)
             Next
             If Urban AndAlso CurRegion.Region.UrbanNeedsRural Then
                 For Each CurRuralRegion As userRegion In RuralScenario.pUserRegions
@@ -557,7 +557,6 @@ Public Class nssScenario
                         ' same name, so rural-only equations never become keys.
                         If DepVarNames.Keys.Contains(CurDepVar.Name) Then
                             DepVarNames.Increment(CurDepVar.Name)
-                            DepVarIndex.Increment(CurDepVar.Name, CurDepVar.OrderIndex)
                         End If
                     Next
                     NumRegionsWithVar += 1
