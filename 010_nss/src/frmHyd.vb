@@ -191,12 +191,12 @@ Friend Class frmHyd
                         With agdList.agdList.Source
                             ' Each scenario takes two columns, time then discharge. Row 0 holds
                             ' headers, so row i shows array index i-1.
-                            .set_CellValue(0, col, T)
+                            .CellValue(0, col) = T
                             col = col + 1
-                            .set_CellValue(0, col, Scenario.Name)
+                            .CellValue(0, col) = Scenario.Name
                             For i = 1 To 45
-                                .set_CellValue(i, col - 1, DoubleToString(hydro_time(i - 1), 5))
-                                .set_CellValue(i, col, DoubleToString(SignificantDigits(actual_hydro(i - 1), 3), 11))
+                                .CellValue(i, col - 1) = DoubleToString(hydro_time(i - 1), 5)
+                                .CellValue(i, col) = DoubleToString(SignificantDigits(actual_hydro(i - 1), 3), 11)
                             Next
                         End With
                         col = col + 1
