@@ -28,9 +28,12 @@ CREATE TABLE Covariance (DepVarID INTEGER, Row INTEGER, Col INTEGER, Value DOUBL
 CREATE TABLE ROIUserParms (RegionID INTEGER, StatisticLabelID INTEGER, PosNegCorrelation DOUBLE, SimVar INTEGER, RegVar INTEGER);
 CREATE TABLE lfStatList (Stat TEXT);
 CREATE TABLE ClimateFactor (x DOUBLE, y DOUBLE, C2 DOUBLE, C25 DOUBLE, C100 DOUBLE);
+-- The first 17 columns of STATION stay in the order of ssStation.ColIndex: ssStation.Edit writes
+-- them by position (StatebasinCode spelled as the library reads it). StationState links a station
+-- to each state that lists it.
 CREATE TABLE STATION (StaID TEXT PRIMARY KEY, Agency_cd TEXT, StationName TEXT, StationTypeCode TEXT, IsRegulated TEXT,
   PeriodOfRecord TEXT, Directions TEXT, StationRemarks TEXT, Latitude DOUBLE, Longitude DOUBLE, DistrictCode TEXT,
-  StateCode TEXT, CountyCode TEXT, HUC TEXT, StateBasinCode TEXT, HCDN2009 TEXT, Station_md TEXT, MCDCode TEXT);
+  StateCode TEXT, CountyCode TEXT, HUC TEXT, StatebasinCode TEXT, HCDN2009 TEXT, Station_md TEXT, MCDCode TEXT);
 CREATE TABLE StationState (StaID TEXT, StateCode TEXT, ROI INTEGER, ROIRegionID INTEGER);
 CREATE TABLE STATIONTYPE (StationTypeCode TEXT PRIMARY KEY, StationType TEXT);
 CREATE TABLE STATEBASIN (StateBasinCode INTEGER, Statebasin TEXT, StateCode TEXT);
@@ -162,3 +165,32 @@ INSERT INTO Covariance VALUES
 (7,1,2,-0.00294152),
 (7,2,1,-0.00294152),
 (7,2,2,0.00230169);
+-- Sample stations: three in Eastland (the third on the border, also listed by Westland) and one in
+-- Westland, with their types, counties, hydrologic units, minor civil divisions and state basins,
+-- and statistics from the sample sources 4 and 5 (one without a source).
+INSERT INTO DATASOURCE VALUES
+(4,'Sample peak-flow statistics of Eastland stations, made up for this database','eastland-peaks.html'),
+(5,'Sample station statistics, second analysis, made up for this database','');
+INSERT INTO STATIONTYPE VALUES ('ST','Stream'), ('CSG','Crest-stage gage');
+INSERT INTO STATEBASIN VALUES (1,'North Basin','01'), (2,'South Basin','01'), (5,'Coastal Basin','01'), (1,'Highland Basin','02');
+INSERT INTO STATION VALUES
+('01010000','USGS','Alder Creek near Ashby','ST','N','1950-2020','From Ashby, 2 mi north on Route 1','Sample station',40.1,-75.2,
+ '01','01','001','02040101','1','Y',NULL,'0101'),
+('01020000','USGS','Birch Run at Bellton','CSG','N','1961-2015','At the Bellton road bridge',NULL,40.3,-75.6,
+ '01','01','001','02040102','2','N',NULL,'0102'),
+('01030000','USGS','Cedar River at Carter','ST','Y','1930-2020','Below Carter dam','Regulated by Carter dam',40.6,-76.1,
+ '01','01','003','02040101','1','N',NULL,'0301'),
+('02010000','USGS','Dry Fork near Dale','ST','N','1970-2020',NULL,NULL,41.2,-80.4,'02','02','005','05010001','1','N',NULL,'0501');
+INSERT INTO StationState VALUES ('01010000','01',0,0), ('01020000','01',0,0), ('01030000','01',0,0), ('01030000','02',0,0),
+('02010000','02',0,0);
+INSERT INTO STATISTIC VALUES
+('01010000',1,4,'Y',850,45,0.12,NULL,700,1030,'1950-10-01','2020-09-30',NULL,NULL),
+('01010000',1,5,'N',830,40,NULL,NULL,NULL,NULL,NULL,NULL,'Older analysis',NULL),
+('01010000',6,4,'Y',3900,45,0.2,NULL,NULL,NULL,NULL,NULL,NULL,NULL),
+('01010000',40,4,'Y',12.5,NULL,NULL,NULL,NULL,NULL,NULL,NULL,NULL,NULL),
+('01010000',21,5,'N',1.2,30,NULL,NULL,NULL,NULL,NULL,NULL,NULL,NULL),
+('01020000',1,5,'N',410,25,NULL,NULL,NULL,NULL,NULL,NULL,NULL,NULL),
+('01020000',1,NULL,'N',400,20,NULL,NULL,NULL,NULL,NULL,NULL,'Source unknown',NULL),
+('01020000',3,5,'N',980,25,NULL,NULL,NULL,NULL,NULL,NULL,NULL,NULL),
+('01030000',1,4,'Y',2100,70,NULL,NULL,NULL,NULL,NULL,NULL,NULL,NULL),
+('02010000',1,5,'N',640,50,NULL,NULL,NULL,NULL,NULL,NULL,NULL,NULL);

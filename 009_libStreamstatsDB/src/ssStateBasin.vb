@@ -131,7 +131,7 @@ Imports atcUtility
         End If
     End Sub
 
-    Private Function GetStationType(ByRef TypeCode As String) As ssStationType
+    Private Function GetStationType(ByVal TypeCode As String) As ssStationType
         Dim ssStnTypeRS As Recordset
         Dim StnType As New ssStationType
 

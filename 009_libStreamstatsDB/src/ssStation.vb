@@ -307,7 +307,7 @@ Public Class ssStation
                                 Case 13 'huc 13
                                     rsStaID("HUC").Value = NewValue
                                 Case 14 'statebasincode 14
-                                    rsStaID("StateBasin").Value = NewValue
+                                    rsStaID("StatebasinCode").Value = NewValue
                                 Case 15 'HCDN 15
                                     rsStaID("HCDN2009").Value = NewValue
                                 Case 16 'StationMD 16
