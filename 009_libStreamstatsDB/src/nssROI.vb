@@ -64,6 +64,7 @@ Public Class nssROI
             'Add stations
             Do While Not RS.EOF
                 sta = New ssStation(DB, RS)
+                sta.ROIIndex = pStations.Count 'row of the station in the state's record-length and correlation matrices
                 pStations.Add(sta.ID, sta)
                 RS.MoveNext()
             Loop

@@ -30,7 +30,7 @@ Public Class nssRegion
 
     ''' <summary>
     ''' nssParameter of each Parameters row of this region, keyed by NSSName, in ParmID order; the
-    ''' first is the drainage area.
+    ''' first is the drainage area. Their region-of-influence flags come from ROIUserParms.
     ''' </summary>
     Public ReadOnly Property Parameters() As atcCollection
         Get
@@ -57,6 +57,21 @@ Public Class nssRegion
                             .Units = DB.Units(.ConvFlag)
                         End With
                         pParameters.Add(lParameter.NSSName, lParameter)
+                    End If
+                    rs.MoveNext()
+                Loop
+                rs.Close()
+                ' Region-of-influence flags of the parameters, one ROIUserParms row per label
+                rs = DB.DB.OpenRecordset("ROIUserParms")
+                Do Until rs.EOF
+                    If rs.Fields("RegionID").Value = ID Then
+                        For Each lParameter As nssParameter In pParameters
+                            If lParameter.LabelCode = rs.Fields("StatisticLabelID").Value Then
+                                If Not IsDBNull(rs.Fields("PosNegCorrelation").Value) Then lParameter.CorrelationType = rs.Fields("PosNegCorrelation").Value
+                                lParameter.SimulationVar = CBool(rs.Fields("SimVar").Value)
+                                lParameter.RegressionVar = CBool(rs.Fields("RegVar").Value)
+                            End If
+                        Next
                     End If
                     rs.MoveNext()
                 Loop

@@ -70,11 +70,27 @@ Public Class nssState
         End Get
     End Property
 
+    ''' <summary>
+    ''' The settings come from the ROISettings row whose StateCode is the code nssROI knows them by;
+    ''' without one, no station is selected.
+    ''' </summary>
     Private Function NewROI(ByVal aFlowType As String, ByVal aStateCode As String) As nssROI
         Dim lROI As New nssROI
         lROI.DB = DB
         lROI.FlowType = aFlowType
         lROI.StateCode = aStateCode
+        Dim rs As DAO.Recordset = DB.DB.OpenRecordset("ROISettings")
+        Do Until rs.EOF
+            If rs.Fields("StateCode").Value = aStateCode Then
+                lROI.SimStations = rs.Fields("SimStations").Value
+                lROI.Distance = CBool(rs.Fields("Distance").Value)
+                lROI.ClimateFactor = CBool(rs.Fields("ClimateFactor").Value)
+                lROI.Regress = CBool(rs.Fields("Regress").Value)
+                lROI.UseRegions = CBool(rs.Fields("UseRegions").Value)
+            End If
+            rs.MoveNext()
+        Loop
+        rs.Close()
         Return lROI
     End Function
 End Class

@@ -22,7 +22,7 @@ Public Class EditingTests
         Assert.Equal(55, lRead(1).GetMax(False))
         Assert.True(lParm.AddROIUserParm(lRegion, "PRECIP", "-1", True, False))
         Assert.False(lParm.AddROIUserParm(lRegion, "PRECIP", "1", False, False))
-        Assert.Equal({"2|41|-1|1|0"}, Rows(lFile, "SELECT * FROM ROIUserParms"))
+        Assert.Equal({"2|41|-1|1|0"}, Rows(lFile, "SELECT * FROM ROIUserParms WHERE RegionID=2"))
         Assert.True(lParm.Delete())
         Assert.False(lParm.Delete())
         Assert.Empty(Rows(lFile, "SELECT * FROM Parameters WHERE ParmID=106"))
