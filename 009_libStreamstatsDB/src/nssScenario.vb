@@ -598,13 +598,15 @@ Public Class nssScenario
     End Function
 
     Dim pscenCurRegDisc As List(Of Double)
+    Dim pscenCurRegDiscMetric As Boolean
     ''' <summary>
-    ''' The first call computes and caches all discharges. Later calls read that cache, whatever
-    ''' collection they pass.
+    ''' The first call computes and caches all discharges, in the project's units. Later calls read
+    ''' that cache, whatever collection they pass, until the project's units change.
     ''' </summary>
     Public Function Discharge(ByVal IntervalIndex As Integer, ByVal aAllReturns As atcCollection) As Double
 
-        If pscenCurRegDisc Is Nothing Then
+        If pscenCurRegDisc Is Nothing OrElse pscenCurRegDiscMetric <> Project.Metric Then
+            pscenCurRegDiscMetric = Project.Metric
             pscenCurRegDisc = New List(Of Double)
             pscenCurRegDisc.AddRange(Discharges(aAllReturns))
         End If

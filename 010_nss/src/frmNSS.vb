@@ -459,6 +459,8 @@ StartChooseDB:
                 Project.Clear()
                 Clear()
                 Project.LoadNSSdatabase(DatabasePath)
+                ' The state (and so its regions and equations) is taken again from the new database.
+                Project.State = Project.DB.States.ItemByKey(Project.State.Code)
 
                 SaveSetting("StreamStatsDB", "Defaults", "nssDatabaseV6", DatabasePath)
             End If
@@ -497,7 +499,7 @@ StartChooseDB:
             .Title = "Open Status File"
             .Filter = "NSS Status Files (*.nss)|*.nss|All Files|*.*"
             .FilterIndex = 0
-            .ShowDialog()
+            If .ShowDialog() <> DialogResult.OK Then Exit Sub
             Project.FileName = .FileName
 
             If Len(Dir(Project.FileName)) > 0 Then
@@ -549,7 +551,7 @@ ErrHand:
             .Title = "Save NSS Report"
             .Filter = "NSS Report (*.txt)|*.txt|All Files|*.*"
             .FilterIndex = 0
-            .ShowDialog()
+            If .ShowDialog() <> DialogResult.OK Then Exit Sub
             SaveFileString(.FileName, Project.Report)
             OpenFile(.FileName, False)
         End With
@@ -569,7 +571,7 @@ ErrHand:
             .Title = "Save NSS Status File"
             .Filter = "NSS Status Files (*.nss)|*.nss|All Files|*.*"
             .FilterIndex = 0
-            .ShowDialog()
+            If .ShowDialog() <> DialogResult.OK Then Exit Sub
             SaveFileString(.FileName, Project.XML)
         End With
         Exit Sub
@@ -739,7 +741,9 @@ ErrHand:
     End Sub
 
     Private Sub txtName_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtName.TextChanged
-        ' Every keystroke writes through to Project.Name.
+        ' Every keystroke writes through to Project.Name. The designer's text, set before the form
+        ' is created, is not the project's name.
+        If Not Created Then Exit Sub
         Project.Name = txtName.Text
     End Sub
 

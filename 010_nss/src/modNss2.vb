@@ -39,10 +39,11 @@ Module modNss2
                 If Len(Dir(Project.filename)) > 0 Then
                     strDebug &= vbCr & "Loading " & Project.filename
                     Project.XML = MapWinUtility.Strings.WholeFileString(Project.filename, 1000)
-                Else
-                    strDebug &= vbCr & "Not Loading " & Project.filename & " (not found)"
-                    ' With no saved project, start from an empty one so the main window still has
-                    ' a project.
+                End If
+                If Project.State Is Nothing Then
+                    strDebug &= vbCr & "Not Loading " & Project.filename & " (not found or not read)"
+                    ' With no saved project, or one that could not be read, start from an empty one
+                    ' so the main window still has a project.
                     Project.XML = "<NSSproject name=""Unnamed"" username="""" state=""01"" metric=""False"" currentrural=""0"" currenturban=""0""></NSSproject>"
                 End If
 

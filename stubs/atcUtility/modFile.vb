@@ -55,9 +55,15 @@ Namespace atcUtility
         End Sub
 
         ''' <summary>Opens a file, folder or web address with the desktop's opener; aWait waits until it
-        ''' is closed.</summary>
+        ''' is closed. Where the machine has no program to open it with, that is only traced.</summary>
         Public Sub OpenFile(ByVal aFileOrAddress As String, Optional ByVal aWait As Boolean = False)
-            Dim lProcess As Process = Process.Start(New ProcessStartInfo(aFileOrAddress) With {.UseShellExecute = True})
+            Dim lProcess As Process
+            Try
+                lProcess = Process.Start(New ProcessStartInfo(aFileOrAddress) With {.UseShellExecute = True})
+            Catch ex As System.ComponentModel.Win32Exception When File.Exists(aFileOrAddress) OrElse Directory.Exists(aFileOrAddress) OrElse aFileOrAddress.Contains("://")
+                Trace.WriteLine("No program opens " & aFileOrAddress & ": " & ex.Message)
+                Return
+            End Try
             If aWait AndAlso lProcess IsNot Nothing Then lProcess.WaitForExit()
         End Sub
 
