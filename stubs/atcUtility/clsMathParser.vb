@@ -178,7 +178,7 @@ Namespace atcUtility
                     If lFunction <> "ln" AndAlso lFunction <> "log" AndAlso lFunction <> "exp" Then Throw New FormatException("Unknown function " & lName)
                     Return Joined(lFunction, ParseAtom(), Nothing)
                 End If
-                Dim lIndex As Integer = pNames.FindIndex(Function(n) String.Equals(n, lName, StringComparison.OrdinalIgnoreCase))
+                Dim lIndex As Integer = VariableIndex(lName)
                 If lIndex < 0 Then
                     pNames.Add(lName)
                     pValues.Add(0)

@@ -289,20 +289,30 @@ void ZCAT_(int *ifltab, int *icunit, int *icdunt, int *inunit, const char *cinst
     msg("ZCAT: Catalog written for", dssname);
 }
 
+/* The pathname (400 characters) and time window of a regular time series call: 0, or the status
+ * code when the file is not open, no value is asked for, or the interval or start can't be read. */
+static int rts_window(const int *ifltab, const char *cpath, int lpath, const char *cdate, int ldate,
+                      const char *ctime, int ltime, int nvals, char *path, long long *start,
+                      long long *secs, int *months) {
+    char date[64], time[64];
+    cstr(path, 400, cpath, lpath);
+    cstr(date, sizeof date, cdate, ldate);
+    cstr(time, sizeof time, ctime, ltime);
+    if (!ifltab[0]) return 10;
+    if (nvals < 1) return 11;
+    if (!interval(path, secs, months)) return 12;
+    if (!dss_time(date, time, start)) return 15;
+    return 0;
+}
+
 void ZRRTS_(int *ifltab, const char *cpath, int lpath, const char *cdate, int ldate, const char *ctime,
             int ltime, int *nvals, float *values, char *cunits, int lunits, char *ctype, int ltype,
             int *iofset, int *istat) {
-    char path[400], date[64], time[64];
+    char path[400];
     long long start, secs;
     int months, found = 0;
-    cstr(path, sizeof path, cpath, lpath);
-    cstr(date, sizeof date, cdate, ldate);
-    cstr(time, sizeof time, ctime, ltime);
     *iofset = 0;
-    if (!ifltab[0]) { *istat = 10; return; }
-    if (*nvals < 1) { *istat = 11; return; }
-    if (!interval(path, &secs, &months)) { *istat = 12; return; }
-    if (!dss_time(date, time, &start)) { *istat = 15; return; }
+    if ((*istat = rts_window(ifltab, cpath, lpath, cdate, ldate, ctime, ltime, *nvals, path, &start, &secs, &months))) return;
     Rec *r = find(path);
     if (r && r->pd) { *istat = 20; return; }
     for (int i = 0; i < *nvals; i++) {
@@ -319,17 +329,11 @@ void ZRRTS_(int *ifltab, const char *cpath, int lpath, const char *cdate, int ld
 void ZSRTS_(int *ifltab, const char *cpath, int lpath, const char *cdate, int ldate, const char *ctime,
             int ltime, int *nvals, const float *values, const char *cunits, int lunits, const char *ctype,
             int ltype, int *iplan, int *istat) {
-    char path[400], date[64], time[64];
+    char path[400];
     long long start, secs;
     int months, stored = 0;
     (void)iplan;
-    cstr(path, sizeof path, cpath, lpath);
-    cstr(date, sizeof date, cdate, ldate);
-    cstr(time, sizeof time, ctime, ltime);
-    if (!ifltab[0]) { *istat = 10; return; }
-    if (*nvals < 1) { *istat = 11; return; }
-    if (!interval(path, &secs, &months)) { *istat = 12; return; }
-    if (!dss_time(date, time, &start)) { *istat = 15; return; }
+    if ((*istat = rts_window(ifltab, cpath, lpath, cdate, ldate, ctime, ltime, *nvals, path, &start, &secs, &months))) return;
     for (int i = 0; i < *nvals; i++) if (values[i] != MISSING) stored++;
     if (!stored) { *istat = 4; return; }
     Rec *r = find(path);
