@@ -23,11 +23,14 @@ Public Class ProgramTests
     End Sub
 
     Private Shared Sub Answer(ByVal title As String, Optional ByVal key As String = "Escape")
-        Xdotool("search --sync --name """ & title & """ sleep 1 key --window %1 " & key, title)
+        Wait(DismissBox(title, key), title)
     End Sub
 
     Private Shared Sub Xdotool(ByVal args As String, ByVal what As String)
-        Dim x As Process = Process.Start(New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False})
+        Wait(Process.Start(New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False}), what)
+    End Sub
+
+    Private Shared Sub Wait(ByVal x As Process, ByVal what As String)
         Dim done As Boolean = x.WaitForExit(30000)
         If Not done Then x.Kill()
         Assert.True(done, what)

@@ -14,7 +14,7 @@ Public Module Windows
 
     Private Function StartDisplay() As Process
         ' A shell watches this process and ends the display when it ends.
-        Dim x As Process = Process.Start(New ProcessStartInfo("sh", "-c ""Xvfb -displayfd 3 -screen 0 1280x1024x24 -nolisten tcp 3>&1 1>/dev/null 2>&1 & x=$!; " & _
+        Dim x As Process = Process.Start(New ProcessStartInfo("sh", "-c ""Xvfb -displayfd 3 -screen 0 1280x1024x24 -nolisten tcp -noreset 3>&1 1>/dev/null 2>&1 & x=$!; " & _
             "while kill -0 " & Process.GetCurrentProcess.Id & " 2>/dev/null; do sleep 1; done; kill $x""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Environment.SetEnvironmentVariable("DISPLAY", ":" & x.StandardOutput.ReadLine())
         Return x
@@ -93,18 +93,7 @@ Public Module Windows
     ''' <summary>Answers the file dialog (or box) titled title with a file name, as a user typing it
     ''' would (none: Escape).</summary>
     Public Sub AnswerDialog(ByVal title As String, ByVal fileName As String)
-        Dim search As Process = Helper(Process.Start(New ProcessStartInfo("xdotool", "search --sync --name """ & title & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}))
-        Threading.Tasks.Task.Run(Sub()
-                                     Dim w As String = search.StandardOutput.ReadLine()
-                                     If w Is Nothing Then Return
-                                     Threading.Thread.Sleep(1000)
-                                     If fileName IsNot Nothing Then Xdo("type --window " & w & " """ & fileName & """")
-                                     Xdo("key --window " & w & If(fileName Is Nothing, " Escape", " Return"))
-                                 End Sub)
-    End Sub
-
-    Private Sub Xdo(ByVal args As String)
-        Process.Start(New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False}).WaitForExit()
+        Helper(DismissBox(title, If(fileName Is Nothing, "Escape", "Return"), text:=fileName))
     End Sub
 
     Private ReadOnly Helpers As New List(Of Process)

@@ -161,10 +161,7 @@ Public Class ScreenTests
         End Using
         Dim lMain As Object = ShowForm("frmNSS")
         ' The user types the file's path in the file dialog and presses Enter
-        Dim lDialog As String = "xdotool search --sync --name 'Please locate NSS or StreamStats database version 6' "
-        Dim lTyping As New ProcessStartInfo("sh", "-c """ & lDialog & "sleep 1 type --window %1 '" & lOther & "'; " &
-                                            lDialog & "key --window %1 Return""") With {.UseShellExecute = False}
-        Using lTypist As Process = Process.Start(lTyping)
+        Using lTypist As Process = DismissBox("Please locate NSS or StreamStats database version 6", text:=lOther)
             lMain.mnuDatabase_Click(Nothing, EventArgs.Empty)
             lTypist.WaitForExit(10000)
         End Using

@@ -30,13 +30,12 @@ Public Class RasJobTests
         File.WriteAllText(F(name), String.Join(vbCrLf, lines) & vbCrLf)
     End Sub
 
-    ''' <summary>Runs wmsras.exe args and presses Enter in each window named, in turn: "wmsras" is a message box,
-    ''' the others the stand-in's window, whose closing ends the keep-alive loop. Fails when one never shows.</summary>
+    ''' <summary>Runs wmsras.exe args and answers each window named, in turn: "wmsras" is a message box (Enter),
+    ''' the others the stand-in's window (its Close button), whose closing ends the keep-alive loop. Fails when one never shows.</summary>
     Private Function Run(ByVal args As String, ByVal ParamArray windows() As String) As Integer
         Dim job As Task(Of Integer) = Task.Run(Function() RunMono(F("wmsras.exe"), args, m_Dir))
         For Each title As String In windows
-            Using p As Process = If(title = "wmsras", DismissBox("^wmsras$"), Process.Start(New ProcessStartInfo("xdotool",
-                    "search --sync --name """ & title & """ sleep 0.5 windowfocus %1 sleep 0.3 key Return") With {.UseShellExecute = False}))
+            Using p As Process = If(title = "wmsras", DismissBox("^wmsras$"), DismissBox(title, click:="240 350"))
                 Dim shown As Boolean = p.WaitForExit(30000)
                 If Not shown Then p.Kill()
                 Assert.True(shown, "no window " & title)
