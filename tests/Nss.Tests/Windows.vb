@@ -93,16 +93,11 @@ Public Module Windows
     ''' <summary>Answers the file dialog (or box) titled title with a file name, as a user typing it
     ''' would (none: Escape).</summary>
     Public Sub AnswerDialog(ByVal title As String, ByVal fileName As String)
-        Helper(DismissBox(title, If(fileName Is Nothing, "Escape", "Return"), text:=fileName))
+        Helpers.Add(DismissBox(title, If(fileName Is Nothing, "Escape", "Return"), text:=fileName))
     End Sub
 
+    ''' <summary>The processes still waiting for a window, for CloseAll to end.</summary>
     Private ReadOnly Helpers As New List(Of Process)
-
-    ''' <summary>Keeps a process waiting for a window, for CloseAll to end if it still waits.</summary>
-    Public Function Helper(ByVal waiting As Process) As Process
-        Helpers.Add(waiting)
-        Return waiting
-    End Function
 
     ''' <summary>Closes every window left open.</summary>
     Public Sub CloseAll()
