@@ -199,6 +199,7 @@ Partial Class frmNSS
         '
         '_mnuRecent_0
         '
+        Me.mnuRecent.SetIndex(Me._mnuRecent_0, CType(0, Short))
         Me._mnuRecent_0.Name = "_mnuRecent_0"
         Me._mnuRecent_0.Size = New System.Drawing.Size(153, 6)
         '

@@ -307,6 +307,9 @@ Friend Class frmNSS
         TestState &= vbCr & "Setting ProjectEvents"
         ProjectEvents = Project
 
+        TestState &= vbCr & "RetrieveWindowSettings"
+        RetrieveWindowSettings()
+
         TestState &= vbCr & "InitDischRatio"
         InitDischRatio()
 
@@ -504,6 +507,7 @@ StartChooseDB:
 
             If Len(Dir(Project.FileName)) > 0 Then
                 Project.XML = WholeFileString(Project.FileName, 1000)
+                AddRecentFile(Project.FileName)
             End If
         End With
         Exit Sub
@@ -526,6 +530,7 @@ ErrHand:
             If Len(Dir(ff)) > 0 Then
                 Project.FileName = ff
                 Project.XML = WholeFileString(ff, 1000)
+                AddRecentFile(ff)
             Else
                 ' Each later entry moves up one slot with its "&n" label renumbered, then the last
                 ' slot is unloaded.
@@ -573,6 +578,7 @@ ErrHand:
             .FilterIndex = 0
             If .ShowDialog() <> DialogResult.OK Then Exit Sub
             SaveFileString(.FileName, Project.XML)
+            AddRecentFile(.FileName)
         End With
         Exit Sub
 ErrHand:
@@ -793,6 +799,8 @@ ErrHand:
         For i = CInt(mnuRecent.Count()) - 1 To 1 Step -1
             SaveSetting(appName, SectionRecentFiles, CStr(i), CStr(mnuRecent.Item(i).Tag))
         Next i
+        ' Keys from Count on, left from a longer list, are emptied.
+        i = mnuRecent.Count()
         While GetSetting(appName, SectionRecentFiles, CStr(i), "") <> ""
             SaveSetting(appName, SectionRecentFiles, CStr(i), "")
             i += 1
@@ -800,5 +808,14 @@ ErrHand:
     End Sub
 
     Private Sub RetrieveWindowSettings()
+        Dim i As Integer = 1
+
+        ' The saved keys are added from the last to "1", so that "1" ends at the top.
+        While GetSetting(appName, SectionRecentFiles, CStr(i), "") <> ""
+            i += 1
+        End While
+        For i = i - 1 To 1 Step -1
+            AddRecentFile(GetSetting(appName, SectionRecentFiles, CStr(i), ""))
+        Next i
     End Sub
 End Class

@@ -100,8 +100,9 @@ Namespace Global.Microsoft.VisualBasic.Compatibility.VB6
         End Sub
     End Class
 
+    ''' <summary>Menu items; element 0 may be a separator, as a list of recent files has.</summary>
     Public Class ToolStripMenuItemArray
-        Inherits BaseControlArray(Of ToolStripMenuItem)
+        Inherits BaseControlArray(Of ToolStripItem)
 
         Public Event Click As EventHandler
 
@@ -109,34 +110,34 @@ Namespace Global.Microsoft.VisualBasic.Compatibility.VB6
             MyBase.New(Container)
         End Sub
 
-        ''' <summary>Makes element Index, like element 0 (text, visibility, enabled, checked), and puts it
-        ''' in the menu after the element with the highest index.</summary>
+        ''' <summary>Makes element Index, a menu item like element 0 (text, visibility as set, enabled,
+        ''' checked), and puts it in the menu after the element with the highest index.</summary>
         Public Sub Load(ByVal Index As Short)
             If pItems.ContainsKey(Index) Then Throw New ArgumentException("Control array element " & Index & " already exists.")
-            Dim lFirst As ToolStripMenuItem = Me(0)
+            Dim lFirst As ToolStripItem = Me(0)
             Dim lNew As New ToolStripMenuItem(lFirst.Text)
-            lNew.Visible = lFirst.Visible
+            lNew.Available = lFirst.Available
             lNew.Enabled = lFirst.Enabled
-            lNew.Checked = lFirst.Checked
-            Dim lLast As ToolStripMenuItem = pItems.Values.Last
+            If TypeOf lFirst Is ToolStripMenuItem Then lNew.Checked = CType(lFirst, ToolStripMenuItem).Checked
+            Dim lLast As ToolStripItem = pItems.Values.Last
             lLast.Owner.Items.Insert(lLast.Owner.Items.IndexOf(lLast) + 1, lNew)
             SetIndex(lNew, Index)
         End Sub
 
         ''' <summary>Takes element Index out of its menu and out of the array.</summary>
         Public Sub Unload(ByVal Index As Short)
-            Dim lItem As ToolStripMenuItem = Me(Index)
+            Dim lItem As ToolStripItem = Me(Index)
             Unhook(lItem)
             pItems.Remove(Index)
             If lItem.Owner IsNot Nothing Then lItem.Owner.Items.Remove(lItem)
             lItem.Dispose()
         End Sub
 
-        Protected Overrides Sub Hook(ByVal o As ToolStripMenuItem)
+        Protected Overrides Sub Hook(ByVal o As ToolStripItem)
             AddHandler o.Click, AddressOf OnClick
         End Sub
 
-        Protected Overrides Sub Unhook(ByVal o As ToolStripMenuItem)
+        Protected Overrides Sub Unhook(ByVal o As ToolStripItem)
             RemoveHandler o.Click, AddressOf OnClick
         End Sub
 

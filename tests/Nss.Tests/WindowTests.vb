@@ -84,6 +84,38 @@ Public Class WindowTests
         Assert.True(box.WaitForExit(5000), "no message")
     End Sub
 
+    ''' <summary>The File menu's recent status files, entries 1 on of mnuRecent.</summary>
+    Private Shared Function RecentFiles(ByVal main As Form) As String()
+        Dim recent As Object = CObj(main).mnuRecent
+        Return Enumerable.Range(1, recent.Count() - 1).Select(Function(i) CStr(recent(CShort(i)).Text)).ToArray
+    End Function
+
+    <Fact>
+    Public Sub StatusFilesSavedAreListedAtTheNextStartReopenedFromTheListAndDroppedWhenGone()
+        Dim dir As String = NewTempDir(), first As String = Path.Combine(dir, "first.nss"), second As String = Path.Combine(dir, "second.nss")
+        CloseAll()
+        SaveSetting("NSS", "Recent Files", "1", "")
+        Dim main As Form = ShowMain()
+        AnswerDialog("Save NSS Status File", first)
+        CObj(main).mnuSaveAs_Click(Nothing, Nothing)
+        NewScenario(main, False, "25", "Piedmont", Precip & "=45")
+        AnswerDialog("Save NSS Status File", second)
+        CObj(main).mnuSaveAs_Click(Nothing, Nothing)
+        CloseAll()
+        main = ShowMain()
+        Assert.Equal({"&1 second.nss", "&2 first.nss"}, RecentFiles(main))
+        CObj(main).mnuRecent(1).PerformClick()
+        Assert.Equal({"Rural 1"}, CType(Ctl(main, "cboScenarioRural"), ComboBox).Items.Cast(Of String))
+        ' A file that is gone is dropped, with a message, and stays dropped at the next start
+        File.Delete(first)
+        Dim box As Process = DismissBox("^Recent File Error$", "Escape")
+        CObj(main).mnuRecent(2).PerformClick()
+        Assert.True(box.WaitForExit(5000), "no message")
+        Assert.Equal({"&1 second.nss"}, RecentFiles(main))
+        CloseAll()
+        Assert.Equal({"&1 second.nss"}, RecentFiles(ShowMain()))
+    End Sub
+
     <Theory>
     <InlineData(0, False, "Piedmont|Coastal Plain")>
     <InlineData(1, False, "Eastland Zero Flow")>
