@@ -320,6 +320,8 @@ Public Class Form1
         Catch ex As Threading.ThreadAbortException
 
         Catch ex As Exception
+            ' Mono hands an abort on as a WebException: Cancel shows no message.
+            If TypeOf ex Is WebException And (Thread.CurrentThread.ThreadState And ThreadState.AbortRequested) <> 0 Then Exit Sub
             Dim exceptionTitle As String = "An error occured in downloading the "
             exceptionTitle += webService
             exceptionTitle += " data. "
@@ -507,6 +509,8 @@ Public Class Form1
         Catch ex As Threading.ThreadAbortException
 
         Catch ex As Exception
+            ' Mono hands an abort on as a WebException: Cancel shows no message.
+            If TypeOf ex Is WebException And (Thread.CurrentThread.ThreadState And ThreadState.AbortRequested) <> 0 Then Exit Sub
             Dim exceptionTitle As String = "An error occured in getting the XML file data. "
             If TypeOf ex Is WebException Then
                 Dim exceptionMessage As String = "Unable to contact server. Please check your internet connection. If the problem persists, please contact technical support."

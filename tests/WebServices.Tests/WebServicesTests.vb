@@ -110,14 +110,18 @@ Public Class WebServicesTests
         Assert.False(File.Exists(Path.Combine(d, "out.tif")))
     End Sub
 
-    <Fact>
-    Public Sub CancelAbortsTheDownloadAndClosesTheWindow()
+    ''' <summary>Cancel while a tile (-launch) or the JSON (-ncdc) is being downloaded from a server that never answers.</summary>
+    <Theory>
+    <InlineData("-launch")>
+    <InlineData("-ncdc")>
+    Public Sub CancelAbortsTheDownloadAndClosesTheWindow(ByVal switch As String)
         Dim listener As New Sockets.TcpListener(IPAddress.Loopback, 0)
         listener.Start() ' takes the connection and never answers
         Dim url As String = "http://127.0.0.1:" & CType(listener.LocalEndpoint, IPEndPoint).Port & "/"
         File.WriteAllText(Path.Combine(d, "catalog.txt"), Catalog("Elevation", {url & "slow.tif"}, {"0|10|0|10"}))
-        File.WriteAllLines(Path.Combine(d, "p.txt"), {Path.Combine(d, "catalog.txt"), "elevation", Path.Combine(d, "out.tif"), "12", "8", "12", "8", Path.Combine(d, "err.txt")})
-        Dim psi As New ProcessStartInfo("mono", """" & exe & """ -launch " & Path.Combine(d, "p.txt"))
+        File.WriteAllLines(Path.Combine(d, "p.txt"), If(switch = "-ncdc", {Path.Combine(d, "out.json"), url & "data", Path.Combine(d, "err.txt")},
+            {Path.Combine(d, "catalog.txt"), "elevation", Path.Combine(d, "out.tif"), "12", "8", "12", "8", Path.Combine(d, "err.txt")}))
+        Dim psi As New ProcessStartInfo("mono", """" & exe & """ " & switch & " " & Path.Combine(d, "p.txt"))
         psi.UseShellExecute = False
         Using p As Process = Process.Start(psi)
             Thread.Sleep(3000)
@@ -126,7 +130,7 @@ Public Class WebServicesTests
             Assert.True(p.WaitForExit(20000), "the window stayed open")
         End Using
         listener.Stop()
-        Assert.False(File.Exists(Path.Combine(d, "err.txt")))
+        Assert.Equal({"catalog.txt", "p.txt"}, Directory.GetFiles(d).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
     End Sub
 
     ''' <summary>Form1.IsInBox(data x min, x max, y min, y max, selection x min, x max, y min, y max).</summary>
