@@ -61,8 +61,12 @@ Namespace atcUtility
             Try
                 lProcess = Process.Start(New ProcessStartInfo(aFileOrAddress) With {.UseShellExecute = True})
             Catch ex As System.ComponentModel.Win32Exception When File.Exists(aFileOrAddress) OrElse Directory.Exists(aFileOrAddress) OrElse aFileOrAddress.Contains("://")
-                Trace.WriteLine("No program opens " & aFileOrAddress & ": " & ex.Message)
-                Return
+                Try 'Mono's shell start runs no opener: the desktop's opener is started itself
+                    lProcess = Process.Start(New ProcessStartInfo("xdg-open", """" & aFileOrAddress & """") With {.UseShellExecute = False})
+                Catch ex2 As System.ComponentModel.Win32Exception
+                    Trace.WriteLine("No program opens " & aFileOrAddress & ": " & ex.Message & "; " & ex2.Message)
+                    Return
+                End Try
             End Try
             If aWait AndAlso lProcess IsNot Nothing Then lProcess.WaitForExit()
         End Sub
