@@ -146,11 +146,10 @@ Module wmsnss
                     Catch ex As Exception
                         ' Try to get the user to copy the nss_v6.mdb to the project folder
                         Dim separator As Char() = "\/".ToCharArray
-                        ' Window must contain a directory separator here. The database is copied
-                        ' beside the project file; for example, C:\proj\basin gives
-                        ' C:\proj\NSS_v6.mdb.
-                        DefaultDB = Window.Substring(0, Window.LastIndexOfAny(separator))
-                        DefaultDB &= "\NSS_v6.mdb"
+                        ' The database is copied beside the project file; for example, C:\proj\basin
+                        ' gives C:\proj\NSS_v6.mdb, and basin (no folder) NSS_v6.mdb in the current folder.
+                        DefaultDB = Window.Substring(0, Window.LastIndexOfAny(separator) + 1)
+                        DefaultDB &= "NSS_v6.mdb"
                         Try
                             FileCopy(AppDB, DefaultDB)
                             Project.LoadNSSdatabase(DefaultDB)
@@ -232,8 +231,8 @@ Module wmsnss
                     Catch ex As Exception
                         ' Try to get the user to copy the nss_v6.mdb to the project folder
                         Dim separator As Char() = "\/".ToCharArray
-                        DefaultDB = Window.Substring(0, Window.LastIndexOfAny(separator))
-                        DefaultDB &= "\NSS_v6.mdb"
+                        DefaultDB = Window.Substring(0, Window.LastIndexOfAny(separator) + 1)
+                        DefaultDB &= "NSS_v6.mdb"
                         Try
                             FileCopy(AppDB, DefaultDB)
                             Project.LoadNSSdatabase(DefaultDB)

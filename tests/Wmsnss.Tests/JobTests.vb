@@ -151,4 +151,18 @@ Public Class JobTests
             If Not box.HasExited Then box.Kill()
         End Try
     End Sub
+
+    <Theory>
+    <InlineData("-load")>
+    <InlineData("-runp")>
+    Public Sub WithoutDatabaseAProjectNamedWithNoFolderIsReportedInABox(ByVal flag As String)
+        File.Delete(Path.Combine(Path.GetDirectoryName(Exe), "NSS_v6.mdb"))
+        Dim box As Process = DismissBox("wmsnss")
+        Try
+            Assert.Equal(0, RunMono(Exe, flag & " base", Dir, 30000))
+            Assert.True(box.WaitForExit(10000), "no box")
+        Finally
+            If Not box.HasExited Then box.Kill()
+        End Try
+    End Sub
 End Class
