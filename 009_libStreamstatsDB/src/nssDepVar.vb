@@ -51,6 +51,7 @@ Public Class nssDepVar
                  Optional ByVal EstErr As String = "", _
                  Optional ByVal PreErr As String = "", _
                  Optional ByVal eqyrs As String = "", _
+                 Optional ByVal Constant As String = "", _
                  Optional ByVal BCF As String = "", _
                  Optional ByVal tDist As String = "", _
                  Optional ByVal Variance As String = "", _
@@ -177,7 +178,8 @@ Public Class nssDepVar
 
     ''' <summary>
     ''' Updates the row with this object's ID, and nothing happens if no row has that ID. Name is
-    ''' resolved again to a label ID.
+    ''' resolved again to a label ID; a Name missing from STATLABEL shows a message and changes
+    ''' nothing.
     ''' </summary>
     Sub Edit(ByVal Name As String, _
              Optional ByVal StdErr As String = "", _
@@ -198,11 +200,15 @@ Public Class nssDepVar
         Try
             DepVars.MoveLast()
             DepVars.FindFirst("DepVarID=" & ID)
-            If DepVars.NoMatch = False Then
+            Dim statID As Integer = GetLabelID(Name, DB)
+            If statID < 0 Then
+                ssMessageBox("'" & Name & "' not found as an available statistic to be a Dependant Variable." & vbCrLf & _
+                    "No change was made.", vbOKOnly, "NSS")
+            ElseIf DepVars.NoMatch = False Then
                 DepVars.Edit()
                 DepVars.Fields("DepVarID").Value = ID
                 DepVars.Fields("Regionid").Value = Region.ID
-                DepVars.Fields("StatisticLabelID").Value = GetLabelID(Name, DB)
+                DepVars.Fields("StatisticLabelID").Value = statID
 
                 ' Non-numeric input keeps the stored value, so a blank leaves the field unchanged.
                 If IsNumeric(StdErr) Then : DepVars.Fields("StdErr").Value = StdErr : End If

@@ -120,9 +120,10 @@ Public Class nssParameter
     End Function
 
     ''' <summary>
-    ''' Adds a ROIUserParms row for this label unless the region already has one. Returns True only
-    ''' when a row was added, and shows no message otherwise. The recordset is opened on Region's
-    ''' database, but rows are filtered and stamped with Me.Region's ID.
+    ''' Adds a ROIUserParms row for this label unless the region already has one or the label is
+    ''' missing from STATLABEL. Returns True only when a row was added, and shows no message
+    ''' otherwise. The recordset is opened on Region's database, but rows are filtered and stamped
+    ''' with Me.Region's ID.
     ''' </summary>
     Function AddROIUserParm(ByVal Region As nssRegion, ByVal StatLabel As String, ByVal CorrelationType As String, ByVal SimVar As Boolean, ByVal RegVar As Boolean) As Boolean
         Dim S As String = GetLabelID(StatLabel, Region.DB)
@@ -134,7 +135,7 @@ Public Class nssParameter
                 'find record with current region and description
                 Params.FindFirst("StatisticLabelID=" & S)
             End If
-            If Params.NoMatch = True Or Params.RecordCount = 0 Then
+            If S > 0 And (Params.NoMatch = True Or Params.RecordCount = 0) Then
                 'Add the ROIUserParms record if not already there
                 Params.AddNew()
                 Params.Fields("Regionid").Value = Me.Region.ID
@@ -187,9 +188,13 @@ Public Class nssParameter
             If Params.RecordCount = 0 Then Exit Sub
             Params.MoveLast()
             Params.FindFirst("ParmID=" & ID)
-            If Params.NoMatch = False Then
+            Dim S As Integer = GetLabelID(StatLabel, Region.DB)
+            If S <= 0 Then
+                ssMessageBox("Parameter " & StatLabel & " not found on the STATLABEL table." & vbCrLf & _
+                             "The parameter was not changed.", vbExclamation, "NSS")
+            ElseIf Params.NoMatch = False Then
                 Params.Edit()
-                Params.Fields("StatisticLabelID").Value = GetLabelID(StatLabel, Region.DB)
+                Params.Fields("StatisticLabelID").Value = S
                 ' Non-numeric Min or Max keeps the stored value.
                 If IsNumeric(Min) Then : Params.Fields("Min").Value = Min : End If
                 If IsNumeric(Max) Then : Params.Fields("Max").Value = Max : End If

@@ -145,6 +145,7 @@ Imports atcUtility
                 StnType.Code = .Fields("StationTypeCode").Value
                 StnType.Name = .Fields("StationType").Value
             End If
+            .Close()
         End With
         Return StnType
     End Function
@@ -181,6 +182,7 @@ Imports atcUtility
             .Fields("Statebasin").Value = BasinName
             .Fields("StateCode").Value = DB.State.code
             .Update()
+            .Close()
         End With
     End Sub
 

@@ -242,7 +242,7 @@ Public Class ssStation
                             'reset this station for later rejection
                             Name = "bad"
                             .Close()
-                            GoTo PrepSS
+                            Exit Sub 'the new code gets no StationState link
                         End If
                     End If
                 End If
@@ -404,6 +404,8 @@ PrepSS:
                         .Close()
                     End Try
                 End With 'rs
+            Else
+                rs.Close()
             End If
         End If
 
@@ -428,6 +430,8 @@ PrepSS:
                             .Close()
                         End Try
                     End With 'rs
+                Else
+                    rs.Close()
                 End If
             End If
 
@@ -492,9 +496,6 @@ PrepSS:
                                         NewValue = GetStateCode(NewValue)
                                     End If
                                 Case 12 'county code 12
-                                    ' Keeps only the first three characters, so "12345" is stored
-                                    ' as "123"; Add stores the county code untrimmed.
-                                    NewValue = Mid(NewValue, 1, 3)
                                 Case 16 'StationMD 16
                                     ' The entered value is ignored; any non-empty entry in column
                                     ' 16 stamps the current time instead.

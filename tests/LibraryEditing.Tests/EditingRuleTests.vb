@@ -69,6 +69,7 @@ Public Class EditingRuleTests
                 Dim lStation As New ssStation With {.DB = lDB, .State = lDB.State}
                 lStation.Add(lValues, 0)
                 Assert.Equal("bad", lStation.Name)
+                Assert.Empty(Rows(lFile, "SELECT * FROM StationState WHERE StaID='01090000'"))
         End Select
         Assert.True(Suppressed(aMessage, lFrom), aMessage)
         Assert.Equal(lRows, Rows(lFile, "SELECT * FROM " & aTable))

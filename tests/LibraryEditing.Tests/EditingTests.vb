@@ -16,12 +16,14 @@ Public Class EditingTests
         Assert.Equal(106, lParm.ID)
         Assert.Equal({"106|2|41|Mean Annual Precipitation|30|55|2"}, Rows(lFile, "SELECT * FROM Parameters WHERE ParmID=106"))
         lParm.Edit("Stream Slope 10 and 85 Percent Points", "2", "x", 3)
+        lParm.Edit("NOSUCH", "9", "x", 3) 'a label missing from STATLABEL changes nothing
         Dim lRead As atcUtility.atcCollection = Region(Open(lFile), "Coastal Plain").Parameters
         Assert.Equal({"DRNAREA", "CSL10_85"}, lRead.Keys.Cast(Of String))
         Assert.Equal(2, lRead(1).GetMin(False))
         Assert.Equal(55, lRead(1).GetMax(False))
         Assert.True(lParm.AddROIUserParm(lRegion, "PRECIP", "-1", True, False))
         Assert.False(lParm.AddROIUserParm(lRegion, "PRECIP", "1", False, False))
+        Assert.False(lParm.AddROIUserParm(lRegion, "NOSUCH", "1", False, False))
         Assert.Equal({"2|41|-1|1|0"}, Rows(lFile, "SELECT * FROM ROIUserParms WHERE RegionID=2"))
         Assert.True(lParm.Delete())
         Assert.False(lParm.Delete())
@@ -34,7 +36,7 @@ Public Class EditingTests
         Dim lDB As nssDatabase = Open(lFile)
         Dim lRegion As nssRegion = Region(lDB, "Coastal Plain")
         Dim lDepVar As New nssDepVar With {.DB = lDB, .Region = lRegion}
-        lDepVar.ID = lDepVar.Add(True, lRegion, "PK5", "46", "", "", "3.5", "1", "1.68", "0.037", "0.61",
+        lDepVar.ID = lDepVar.Add(True, lRegion, "PK5", "46", "", "", "3.5", "0.5", "1", "1.68", "0.037", "0.61",
                                  "80*DRNAREA^0.61", "1,log(DRNAREA)", "2", "x")
         Assert.Equal(26, lDepVar.ID)
         Dim lMatrix(2, 2) As String
@@ -44,8 +46,10 @@ Public Class EditingTests
         Assert.Equal({"80*DRNAREA^0.61", "log(DRNAREA)"}, {lRead.Equation, lRead.XiVector(1)})
         Dim lReadMatrix(,) As String = lRead.PopulateMatrix
         Assert.Equal({Nothing, Nothing, Nothing, Nothing, "0.004", "-0.002", Nothing, "-0.002", "0.0017"}, lReadMatrix.Cast(Of String))
-        lDepVar.Edit("PK5", "44", "", "", "", "", "", "", "", "", "81*DRNAREA^0.6", "1,log(DRNAREA)", "", "75")
-        Assert.Equal({"26|2|2|44|||3.5|0|1|1.68|0.037|0.61|81*DRNAREA^0.6|1,log(DRNAREA)|2|75"}, Rows(lFile, "SELECT * FROM DepVars WHERE DepVarID=26"))
+        For Each lName As String In {"PK5", "NOSUCH"} 'a label missing from STATLABEL changes nothing
+            lDepVar.Edit(lName, "44", "", "", "", "", "", "", "", "", "81*DRNAREA^0.6", "1,log(DRNAREA)", "", "75")
+            Assert.Equal({"26|2|2|44|||3.5|0.5|1|1.68|0.037|0.61|81*DRNAREA^0.6|1,log(DRNAREA)|2|75"}, Rows(lFile, "SELECT * FROM DepVars WHERE DepVarID=26"))
+        Next
         Assert.True(lDepVar.ClearOldMatrix)
         Assert.False(lDepVar.ClearOldMatrix)
         Assert.Empty(Rows(lFile, "SELECT * FROM Covariance WHERE DepVarID=26"))
@@ -132,11 +136,11 @@ Public Class EditingTests
         lStation.ID = "01040000"
         Dim lEdit(2, 1, 16) As String
         lEdit(0, 1, 2) = "Elm Brook at Easton" : lEdit(2, 1, 2) = "Elm Brook near Easton"
-        lEdit(0, 1, 12) = "003" : lEdit(2, 1, 12) = "00777"
+        lEdit(0, 1, 12) = "003" : lEdit(2, 1, 12) = "01007"
         lEdit(0, 1, 14) = "5" : lEdit(2, 1, 14) = "2"
         lEdit(2, 1, 5) = "2000-2020"
         lStation.Edit(lEdit, 1)
-        Dim lRead As ssStation = New ssCounty With {.DB = Open(lFile), .Code = "007"}.Stations(0)
+        Dim lRead As ssStation = New ssCounty With {.DB = Open(lFile), .Code = "01007"}.Stations(0)
         Assert.Equal({"Elm Brook near Easton", "2", "1990-2020"}, {lRead.Name, lRead.StatebasinCode, lRead.Period})
         ' A station another state lists loses only this state's link; one no other state lists goes with its statistics
         lStation.ID = "01030000"
