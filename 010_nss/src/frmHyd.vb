@@ -52,6 +52,8 @@ Friend Class frmHyd
         ' Starts far below any discharge so the first value replaces it; it then holds the peak
         ' over all curves for the shared Y scale.
         Dim maxcfs As Double = -100000.0#
+        ' The longest time over all curves, for the shared X scale.
+        Dim maxhrs As Double = 0
         Dim i As Integer
         Dim scen_use(3) As Integer
         Dim totalparcnt As Double
@@ -72,7 +74,6 @@ Friend Class frmHyd
         Dim agdList As frmList
         Dim GraphPane As ZedGraph.GraphPane
 
-        atcHyd = New atcGraph.atcGraphForm
         col = 0
         ' Any runtime error jumps to ErrHandler, which shows errno, the step that was running.
         On Error GoTo ErrHandler
@@ -99,6 +100,7 @@ Friend Class frmHyd
         Dim lCurve As LineItem = Nothing
         If useGraph Then
             errno = "Set agrform = New atcGraph"
+            atcHyd = New atcGraph.atcGraphForm
             atcHyd.Height = 630
             atcHyd.Width = 880
             zgcHyd = atcHyd.ZedGraphCtrl
@@ -179,6 +181,7 @@ Friend Class frmHyd
                     For i = 0 To 44
                         actual_hydro(i) = disch_ratio(i) * AddedPeaks
                         If actual_hydro(i) > maxcfs Then maxcfs = actual_hydro(i)
+                        If hydro_time(i) > maxhrs Then maxhrs = hydro_time(i)
                     Next
                     If useGraph Then
                         errno = "Set curve data for Scenario " & Scenario.Name
@@ -211,7 +214,7 @@ Friend Class frmHyd
                 .XAxis.Type = AxisType.Linear
 
                 'Scale the axes
-                Scalit(0, hydro_time(44), False, .XAxis.Scale.Min, .XAxis.Scale.Max)
+                Scalit(0, maxhrs, False, .XAxis.Scale.Min, .XAxis.Scale.Max)
 
                 'Set axis labels
                 .XAxis.Title.Text = "Time (hours)" & vbCrLf & "Hydrograph for " & cboInterval.Text & "-yr interval" & vbCrLf & "NOTE:  May not represent actual hydrograph"
@@ -249,6 +252,9 @@ Friend Class frmHyd
         End If
         Exit Sub
 ErrHandler:
+        ' The window this call made is not shown after an error, so it is released here.
+        If atcHyd IsNot Nothing Then atcHyd.Dispose()
+        If agdList IsNot Nothing Then agdList.Dispose()
         MsgBox("Error Calculating Hydrograph" & vbCr & Err.Description & vbCr & errno, MsgBoxStyle.Critical, "NSS")
     End Sub
 

@@ -113,11 +113,11 @@ Friend Class frmNSS
             'No existing estimates, define new ones
             cmdNewRural_Click(cmdNewRural, New System.EventArgs())
         Else
-            ' This order tests LowFlow first, so a scenario with both flags selects Other here.
-            If TempScen.LowFlow Then
-                optAnalysisType(2).Checked = True
-            ElseIf TempScen.ProbEqtn Then
+            ' ProbEqtn is tested before LowFlow, so a scenario with both flags selects Probability.
+            If TempScen.ProbEqtn Then
                 optAnalysisType(1).Checked = True
+            ElseIf TempScen.LowFlow Then
+                optAnalysisType(2).Checked = True
             Else
                 optAnalysisType(0).Checked = True
             End If
@@ -446,7 +446,7 @@ StartChooseDB:
         If Not MapWinUtility.modFile.FileExists(DatabasePath, False, True) Then
             ' Ok retries the search, and Cancel ends the whole application.
             If MsgBox("Could not open database or project" & vbCr & vbCr & Err().Description & vbCr & vbCr & "Search for current database?", MsgBoxStyle.OkCancel, "NSS Database Problem") = MsgBoxResult.Ok Then
-                SaveSetting("StreamStatsDB", "Defaults", "nssDatabaseV5", "NSSv6.mdb")
+                SaveSetting("StreamStatsDB", "Defaults", "nssDatabaseV6", "NSSv6.mdb")
                 GoTo StartChooseDB
             Else
                 End

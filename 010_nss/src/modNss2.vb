@@ -60,8 +60,10 @@ ErrHand:
                       strDebug & vbCr & vbCr & Err.Description & vbCr & vbCr & _
                       "Search for current database?", MsgBoxStyle.OkCancel, "NSS Database Problem") = MsgBoxResult.Ok Then
                 ' Resets the stored database setting to the bare file name before the loop
-                ' searches again.
+                ' searches again; the error just handled is cleared, so that the next pass's
+                ' errors come here again.
                 SaveSetting("StreamStatsDB", "Defaults", "nssDatabaseV6", "NSSv6.mdb")
+                On Error GoTo -1
             Else
                 ' Leaving the loop reaches End, which terminates the whole application.
                 Exit Do

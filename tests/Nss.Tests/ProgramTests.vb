@@ -76,4 +76,16 @@ Public Class ProgramTests
         Assert.True(nss.WaitForExit(30000), "nss still running")
         Assert.False(File.Exists(Status))
     End Sub
+
+    <Fact>
+    Public Sub ADatabaseThatFailsToLoadTwiceIsReportedTwice()
+        File.WriteAllText(Path.Combine(Dir, "NSSv6.mdb"), "not a database")
+        Dim nss As Process = Start()
+        For Each key As String In {"Return", "Escape"}
+            Answer("Please locate NSS help file")
+            Answer("NSS Database Problem", key)
+        Next
+        Assert.True(nss.WaitForExit(30000), "nss still running")
+        Assert.Equal(0, nss.ExitCode)
+    End Sub
 End Class

@@ -136,6 +136,7 @@ Public Class WindowTests
         Assert.Contains("Percent", Estimate(Main, 0))
         Click(Main, "cmdEditRural")
         Assert.Equal({"Eastland Zero Flow"}, Regions)
+        Assert.Equal(1S, Project.AnalysisType)
     End Sub
 
     <Fact>

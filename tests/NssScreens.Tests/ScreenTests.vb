@@ -93,8 +93,11 @@ Public Class ScreenTests
         Next
         Assert.Equal(0.75, lPane.CurveList("Urban 1").Points(0).X, 6)
         Assert.Equal(1.0, lPane.CurveList("Urban N").Points(0).X, 6)
-        ' The axes run from 0 to the scaled largest discharge and the last curve's last time
+        ' The axes run from 0 to the scaled largest discharge and the longest time, also when a shorter lag comes last
         Assert.Equal({0.0, 500.0, 0.0, 10.0}, {lPane.YAxis.Scale.Min, lPane.YAxis.Scale.Max, lPane.XAxis.Scale.Min, lPane.XAxis.Scale.Max})
+        lLags(3).ValueDouble = 1
+        CType(lHyd._cmdHyd_0, Button).PerformClick()
+        Assert.Equal(8.0, CType(OpenForm("atcGraphForm"), atcGraph.atcGraphForm).ZedGraphCtrl.GraphPane.XAxis.Scale.Max)
 
         CType(lHyd._cmdHyd_1, Button).PerformClick()
         Dim lList As atcControls.atcGridSource = Ctl(Of atcControls.atcGrid)(OpenForm("frmList"), "agdList").Source
