@@ -267,7 +267,7 @@ Module dsslib
         Dim strCatFilename As String 'catalog filename
         Dim intPathCount As Integer
         Dim strPathname() As String
-        Dim intIndex As Short
+        Dim intIndex As Integer
 
         ' The catalog sits beside the DSS file with the last three characters of the name
         ' replaced, so "c:\data\basin.dss" becomes "c:\data\basin.dsc". This relies on a
@@ -579,8 +579,8 @@ Module dsslib
             End If
 
             ' A time-only string converts to a date on OLE day 0, so its OA value is just the day
-            ' fraction. For example, 13:00 adds 0.5416667 to the date.
-            dt = Date.FromOADate(dt.ToOADate + CType(lt, Date).ToOADate)
+            ' fraction. For example, 13:00 adds 0.5416667 days to the date.
+            dt = dt.AddDays(CType(lt, Date).ToOADate)
         End If
         ConvDSSDateTimeToJulian = True
 
@@ -799,8 +799,9 @@ ErrHandler:
             ChDrive(Left(lpath, 1))
         End If
         ' Path_File_Ext keeps the trailing backslash on lpath, so it is dropped for the
-        ' comparison: "c:\data\" is compared as "c:\data".
-        If CurDir() <> Left(lpath, Len(lpath) - 1) Then
+        ' comparison: "c:\data\" is compared as "c:\data". A name without a folder stays in the
+        ' current directory.
+        If lpath <> "" AndAlso CurDir() <> Left(lpath, Len(lpath) - 1) Then
             ChDir(lpath)
         End If
         ' Path_File_Ext leaves the period on lname and none on lext. So "c:\data\basin.dss" gives
@@ -1163,7 +1164,7 @@ ErrHandler:
         Dim strDescription As String
         strDescription = "Undefined"
 
-        If IsNothing(lDType) Then
+        If lDType = 0 Then
             Select Case CDTYPE
                 Case "UND"
                     strDescription = "Undefined"
@@ -1250,8 +1251,10 @@ ErrHandler:
         ' Error handling
 ErrHandler:
 
-        ' The error number is kept and only the description is replaced. Any failure while opening
-        ' reads "File Not Found", and any later failure reads "Bad Catalog File".
+        ' The catalog file is closed, the error number is kept and only the description is
+        ' replaced. Any failure while opening reads "File Not Found", and any later failure reads
+        ' "Bad Catalog File".
+        FileClose(intFileNum)
         If phase = "Open" Then
             Err.Description = "File Not Found"
         ElseIf phase = "File" Then
@@ -1558,9 +1561,12 @@ ErrHandler:
                 ' Months are added by splitting the step count into whole years and leftover
                 ' months. For 15 steps from November 1999, 15 \ 12 gives one year; then 3 + 11 =
                 ' 14 passes 12, which adds another year and leaves month 2, giving February 2001.
-                ' Only sDate changes, since "" is passed as the time.
+                ' Only sDate changes, since "" is passed as the time. The day is taken from sDate
+                ' itself, so a 2400 time stays on its date, and a day past the new month's end
+                ' becomes its last day: 31 January gives 29 February 2000.
+                dtTimeStamp = DSStoDateTime(sDate)
                 yearAdjust = Fix(lNumIntervals / 12)
-                day = Microsoft.VisualBasic.DateAndTime.Day(dtTimeStamp) + 1
+                day = Microsoft.VisualBasic.DateAndTime.Day(dtTimeStamp)
                 year = Microsoft.VisualBasic.DateAndTime.Year(dtTimeStamp)
                 month = Microsoft.VisualBasic.DateAndTime.Month(dtTimeStamp)
 
@@ -1571,6 +1577,7 @@ ErrHandler:
                     month2 = month + (lNumIntervals Mod 12)
                 End If
                 year = year + yearAdjust
+                If day > Date.DaysInMonth(year, month2) Then day = Date.DaysInMonth(year, month2)
 
                 DateTimetoDSS(month2 & "/" & day & "/" & year, sDate, "")
 
@@ -1592,7 +1599,8 @@ ErrHandler:
 
         newDate = AddTime(dtTimeStamp, dInterval)
 
-        DateTimetoDSS(CStr(newDate), sDate, sTime)
+        ' Midnight comes back as 2400, which belongs to the previous date.
+        If DateTimetoDSS(CStr(newDate), sDate, sTime) Then sDate = SubtractDay(sDate)
     End Sub
 
 
@@ -1612,19 +1620,14 @@ ErrHandler:
 
     Public Function AddTime(ByRef dtStart As Date, ByRef dAmount As Double) As Date
 
-        Dim dFractionalTime As Double
         Dim dReturnDate As Date
 
         ' OLE dates before 30 Dec 1899 are negative, but their fraction still counts forward
-        ' through the day, so a fractional amount is applied through its complement. From -1.25
-        ' (29 Dec 1899 06:00), adding 0.5 gives -1.25 + 0.5 + 0 - 1 = -1.75, which is 29 Dec 1899
-        ' 18:00.
+        ' through the day, so a fractional amount is added to the date itself: from 29 Dec 1899
+        ' 18:00 (-1.75), adding 0.5 gives 30 Dec 1899 06:00, across midnight.
         If dtStart.ToOADate < 0 Then
             If dAmount <> CShort(dAmount) Then
-
-                dFractionalTime = dAmount - Fix(dAmount)
-
-                dReturnDate = Date.FromOADate(dtStart.ToOADate + (1 - dFractionalTime) + Fix(dAmount) - 1)
+                dReturnDate = dtStart.AddDays(dAmount)
             Else
                 dReturnDate = Date.FromOADate(dtStart.ToOADate + dAmount)
             End If
@@ -1719,8 +1722,7 @@ ErrHandler:
         Dim d_Date As String
         Dim dtDateTime As Date
 
-        ' Both arguments are ByRef, so an empty sTime, or "2400", becomes "0000" in the caller's
-        ' variable.
+        ' Both arguments are ByRef, so an empty sTime becomes "0000" in the caller's variable.
         If sTime = "" Then sTime = "0000"
 
         If sDate <> "" Then
@@ -1730,12 +1732,11 @@ ErrHandler:
                   & Mid(sDate, 3, 3) & " " _
                   & Mid(sDate, 6, 4)
         End If
-        ' 2400 is read as 00:00 of the same date, so "01JAN1990" with "2400" gives 1 Jan 1990
-        ' 00:00.
+        ' 2400 is the end of the date, read as 00:00 of the next day, so "01JAN1990" with "2400"
+        ' gives 2 Jan 1990 00:00.
         If sTime = "2400" Then
-            sTime = "0000"
-            d_Time = Mid(sTime, 1, 2) _
-                  & ":" & Mid(sTime, 3, 2) & ":00"
+            If sDate <> "" Then d_Date = CStr(DateAdd(DateInterval.Day, 1, CDate(d_Date)))
+            d_Time = "00:00:00"
         ElseIf sTime <> "" Then
             d_Time = Mid(sTime, 1, 2) _
                   & ":" & Mid(sTime, 3, 2) & ":00"

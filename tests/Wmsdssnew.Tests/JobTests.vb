@@ -53,4 +53,15 @@ Public Class JobTests
             If Not box.HasExited Then box.Kill()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub LoadTakesADssFileWithoutFolderAndManyRecords()
+        SaveSeries()
+        File.WriteAllLines(Path.Combine(Dir, "c.txt"), {"""a.dss"""})
+        Assert.Equal(0, RunMono(Exe, "-load c.txt", Dir, 30000))
+        Assert.Equal({"""/BASIN/OUTLET/FLOW/01JAN2000/1HOUR/RUN1/"""}, File.ReadAllLines(Path.Combine(Dir, "c.txt.tmp")))
+        File.WriteAllText(Path.Combine(Dir, "a.dss"), "# DSS stand-in file" & vbLf & String.Concat(
+            Enumerable.Range(1, 32768).Select(Function(i) "RTS" & vbLf & "/A/B/C//1HOUR/R" & i & "/" & vbLf & "CFS" & vbLf & "INST-VAL" & vbLf & "0" & vbLf)))
+        Assert.Equal(32768, File.ReadAllLines(Run("-load", "m.txt")).Length)
+    End Sub
 End Class

@@ -39,6 +39,7 @@ Public Class RuleTests
     <Theory>
     <InlineData("05JUN2000", "2400", True, "2000-06-06 00:00")>
     <InlineData("05JUN2000", "930", True, "2000-06-05 09:30")>
+    <InlineData("05JUN1850", "930", True, "1850-06-05 09:30")>
     <InlineData("05JUN2000", "13:00", True, "2000-06-05 13:00")>
     <InlineData("1990", "", True, "1990-01-01 00:00")>
     <InlineData("05JUN2000", "2500", False, "1899-12-30 00:00")>
@@ -59,5 +60,36 @@ Public Class RuleTests
         Dim args() As Object = {p, label, Nothing}
         Assert.Equal(rc, CallDss("ExtractPathPart", args))
         Assert.Equal(part, args(2))
+    End Sub
+
+    <Theory>
+    <InlineData("15JAN2000", "1200", 1, "1MON", "15FEB2000", "1200")>
+    <InlineData("31JAN2000", "1200", 1, "1MON", "29FEB2000", "1200")>
+    <InlineData("31JAN2000", "2400", 2, "1MON", "31MAR2000", "2400")>
+    <InlineData("31DEC1985", "2400", 2, "1YEAR", "31DEC1987", "2400")>
+    <InlineData("05JUN2000", "2400", 1, "1HOUR", "06JUN2000", "0100")>
+    <InlineData("05JUN2000", "2300", 1, "1HOUR", "05JUN2000", "2400")>
+    <InlineData("05JUN2000", "0100", 3, "1HOUR", "05JUN2000", "0400")>
+    <InlineData("05JUN1850", "2300", 1, "1HOUR", "05JUN1850", "2400")>
+    Public Sub DssTimeAddsIntervals(ByVal d As String, ByVal t As String, ByVal n As Integer, ByVal e As String, ByVal newDate As String, ByVal newTime As String)
+        Dim args() As Object = {d, t, n, e}
+        CallDss("AddDSSTime", args)
+        Assert.Equal({newDate, newTime}, {args(0), args(1)})
+        Assert.Equal(Date.Parse("1990-01-02"), CDate(CallDss("DSStoDateTime", {"01JAN1990", "2400"})))
+    End Sub
+
+    <Fact>
+    Public Sub DataTypeIsDescribedByCodeOrNumber()
+        Assert.Equal("Regular-Interval Time Series Data", CallDss("DataTypeDescription", {0, "RTS"}))
+        Assert.Equal("Paired Data", CallDss("DataTypeDescription", {200, "UND"}))
+        Assert.Equal("Undefined", CallDss("DataTypeDescription", {0, "UND"}))
+    End Sub
+
+    <Fact>
+    Public Sub ShortCatalogRaisesAndLeavesTheFileClosed()
+        Dim cat As String = IO.Path.Combine(NewTempDir(), "a.dsc")
+        IO.File.WriteAllText(cat, "Catalog" & vbCrLf)
+        Assert.Equal("Bad Catalog File", Assert.Throws(Of Reflection.TargetInvocationException)(Sub() CallDss("PathnamesInCat", {cat, 0, Nothing})).InnerException.Message)
+        IO.File.WriteAllText(cat, "")
     End Sub
 End Class
