@@ -63,7 +63,7 @@ Public Class Form1
         Dim wsArgument As String = Split(arguments, " ")(0) 'p3  
         Dim file As String
         file = Mid(arguments, Len(wsArgument) + 1)
-        file = Trim(file)
+        file = Trim(file).Trim(""""c)
         line = file
         ' The parameter file is opened before the switch is checked, so a bad path throws here
         ' whichever branch was asked for.
@@ -94,6 +94,7 @@ Public Class Form1
             west = reader.ReadLine
 
             errFile = reader.ReadLine
+            reader.Close()
             Invoke(m_setProgress, "Retrieving data from web services...")
 
             ' Lowercased to match the lowercased DATATYPE field. The match uses Contains, so the
@@ -111,6 +112,7 @@ Public Class Form1
 
             Dim jsonFile As String
             jsonFile = reader.ReadLine  ' all json files for ncdc
+            reader.Close()
 
             Invoke(m_setProgress, "Retrieving data from NCDC...")
             ' The arguments are taken by position, so the first line read becomes the output path
@@ -213,13 +215,13 @@ Public Class Form1
                                 nsCenter = dataLines(1)
                                 ewCenter = dataLines(2)
 
-                                ' get half height of tile
-                                ewDifference = dataLines(3)
                                 ' get half width of tile
+                                ewDifference = dataLines(3)
+                                ' get half height of tile
                                 nsDifference = dataLines(4)
 
                                 ' is coordinate data is in bounds of our viewing window
-                                If IsInBox(nsCenter, ewCenter, ewDifference, nsDifference, _
+                                If IsInBox(ewCenter - ewDifference, ewCenter + ewDifference, nsCenter - nsDifference, nsCenter + nsDifference, _
                                            CDbl(west), CDbl(east), CDbl(south), CDbl(north)) Then
                                     ' set progress for gui
                                     Dim strProgress As String = "Downloading "
@@ -247,48 +249,48 @@ Public Class Form1
                                         If foundSpace <> -1 Then
                                             ' get only URL
                                             url2 = url2.Substring(0, foundSpace)
-
-                                            ' The first file keeps fileName; later ones get " (n)"
-                                            ' before the last dot, e.g. "out.tif", "out (2).tif",
-                                            ' "out (3).tif". count rises only on success, so a
-                                            ' failed download's number is reused.
-                                            Dim outputFile As String = fileName
-
-                                            ' get string ready to be inserted in filename
-                                            If count > 1 Then
-                                                ' find dot representing file extension
-                                                Dim foundDot As Integer = fileName.LastIndexOf(".")
-
-                                                ' found extension
-                                                Dim addStr As String = " (" + count.ToString + ")"
-                                                If foundDot <> -1 Then
-                                                    ' extension
-                                                    outputFile = fileName.Insert(foundDot, addStr)
-                                                Else
-                                                    outputFile = fileName + addStr
-                                                End If
-                                            End If
-
-                                            Dim webClient As New WebClient()
-                                            Try
-                                                webClient.DownloadFile(url2, outputFile)
-                                                ' increment file count
-                                                count += 1
-                                                dataWasDownloaded = True
-                                            Catch ex As Exception
-                                                Dim webClientTitle As String = "An error occured in downloading the "
-                                                webClientTitle += webService
-                                                webClientTitle += " data. "
-                                                ' Mono hands an abort on as a WebException: Cancel shows no message.
-                                                If TypeOf ex Is WebException And (Thread.CurrentThread.ThreadState And ThreadState.AbortRequested) = 0 Then
-                                                    Dim webClientMessage As String = "Unable to download file " + _
-                                                       url2 + " to " + outputFile + ". Please check your internet connection. If the problem persists, please contact technical support."
-                                                    webClientMessage += "  More information: " + ex.ToString()
-                                                    MessageBox.Show(webClientMessage, _
-                                                       webClientTitle)
-                                                End If
-                                            End Try
                                         End If
+
+                                        ' The first file keeps fileName; later ones get " (n)"
+                                        ' before the last dot, e.g. "out.tif", "out (2).tif",
+                                        ' "out (3).tif". count rises only on success, so a
+                                        ' failed download's number is reused.
+                                        Dim outputFile As String = fileName
+
+                                        ' get string ready to be inserted in filename
+                                        If count > 1 Then
+                                            ' find dot representing file extension
+                                            Dim foundDot As Integer = fileName.LastIndexOf(".")
+
+                                            ' found extension
+                                            Dim addStr As String = " (" + count.ToString + ")"
+                                            If foundDot <> -1 Then
+                                                ' extension
+                                                outputFile = fileName.Insert(foundDot, addStr)
+                                            Else
+                                                outputFile = fileName + addStr
+                                            End If
+                                        End If
+
+                                        Dim webClient As New WebClient()
+                                        Try
+                                            webClient.DownloadFile(url2, outputFile)
+                                            ' increment file count
+                                            count += 1
+                                            dataWasDownloaded = True
+                                        Catch ex As Exception
+                                            Dim webClientTitle As String = "An error occured in downloading the "
+                                            webClientTitle += webService
+                                            webClientTitle += " data. "
+                                            ' Mono hands an abort on as a WebException: Cancel shows no message.
+                                            If TypeOf ex Is WebException And (Thread.CurrentThread.ThreadState And ThreadState.AbortRequested) = 0 Then
+                                                Dim webClientMessage As String = "Unable to download file " + _
+                                                   url2 + " to " + outputFile + ". Please check your internet connection. If the problem persists, please contact technical support."
+                                                webClientMessage += "  More information: " + ex.ToString()
+                                                MessageBox.Show(webClientMessage, _
+                                                   webClientTitle)
+                                            End If
+                                        End Try
                                     End If
                                 End If
                             End If
