@@ -124,9 +124,9 @@ Public Class nssProject
     End Property
     Public Property CurrentRuralScenario() As Integer
         Get
-            ' Pulls a stored index down to the collection count when scenarios were removed, and
-            ' writes that back to the field. -1 is returned unchanged.
-            If pCurrentRuralScenario > pRuralScenarios.Count Then pCurrentRuralScenario = pRuralScenarios.Count
+            ' Pulls a stored index down to the last scenario (-1 when none is left) when scenarios
+            ' were removed, and writes that back to the field. -1 is returned unchanged.
+            If pCurrentRuralScenario >= pRuralScenarios.Count Then pCurrentRuralScenario = pRuralScenarios.Count - 1
             CurrentRuralScenario = pCurrentRuralScenario
         End Get
         Set(ByVal Value As Integer)
@@ -142,7 +142,7 @@ Public Class nssProject
     End Property
     Public Property CurrentUrbanScenario() As Integer
         Get
-            If pCurrentUrbanScenario > pUrbanScenarios.Count Then pCurrentUrbanScenario = pUrbanScenarios.Count
+            If pCurrentUrbanScenario >= pUrbanScenarios.Count Then pCurrentUrbanScenario = pUrbanScenarios.Count - 1
             CurrentUrbanScenario = pCurrentUrbanScenario
         End Get
         Set(ByVal Value As Integer)
@@ -161,8 +161,8 @@ Public Class nssProject
             Dim AScen As nssScenario
 
             lXml = "<NSSproject"
-            lXml = lXml & " name=""" & Name & """"
-            lXml = lXml & " username=""" & UserName & """"
+            lXml = lXml & " name=""" & System.Security.SecurityElement.Escape(Name) & """"
+            lXml = lXml & " username=""" & System.Security.SecurityElement.Escape(UserName) & """"
             ' State must be set before reading XML, since its Code is written here.
             lXml = lXml & " state=""" & State.Code & """"
             lXml = lXml & " metric=""" & Metric & """"
@@ -322,11 +322,11 @@ errorhandler:
 
     Private Sub AddScenario(ByVal aScenario As nssScenario, ByRef retval As String)
         retval = retval & "<NSSScenario"
-        retval = retval & " name=""" & aScenario.Name & """"
+        retval = retval & " name=""" & System.Security.SecurityElement.Escape(aScenario.Name) & """"
         ' Omitted when zero or less; loading then defaults it to 0.
         If aScenario.RegCrippenBue > 0 Then retval = retval & " crippenbue=""" & aScenario.RegCrippenBue & """"
         retval = retval & " urban=""" & aScenario.Urban & """"
-        If Not aScenario.RuralScenario Is Nothing Then retval = retval & " ruralname=""" & aScenario.RuralScenario.Name & """"
+        If Not aScenario.RuralScenario Is Nothing Then retval = retval & " ruralname=""" & System.Security.SecurityElement.Escape(aScenario.RuralScenario.Name) & """"
         ' Areas and parameters are always stored in the state's units, not the display units, so a
         ' file reads back the same whatever Metric is set to.
         retval = retval & " area=""" & aScenario.GetArea(State.Metric) & """"

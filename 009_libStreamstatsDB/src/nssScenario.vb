@@ -209,16 +209,16 @@ Public Class nssScenario
                         CurDepVar = CurRegion.Region.DepVarByName(DepVarName)
                         If Not CurDepVar Is Nothing Then
                             ' NaN means "not yet seen". Later regions are compared only against
-                            ' the first region's value.
+                            ' the first region's value, and one difference is kept.
                             If Double.IsNaN(GagedYears) Then
                                 GagedYears = Weight.GetGagedYears(CurDepVar.Name)
                             Else
-                                GagedYearsDiffer = Abs(GagedYears - Weight.GetGagedYears(CurDepVar.Name)) > 0.0000000001
+                                GagedYearsDiffer = GagedYearsDiffer OrElse Abs(GagedYears - Weight.GetGagedYears(CurDepVar.Name)) > 0.0000000001
                             End If
                             If Double.IsNaN(ExpDA) Then
                                 ExpDA = CurDepVar.ExpDA
                             Else
-                                ExpDAdiffer = (Abs(ExpDA - CurDepVar.ExpDA) > 0.0000000001)
+                                ExpDAdiffer = ExpDAdiffer OrElse (Abs(ExpDA - CurDepVar.ExpDA) > 0.0000000001)
                             End If
                             EquivYr(i) += CurDepVar.EquivYears * CurRegion.UserParms.Item(0).GetValue(Project.Metric)
                         End If
@@ -1134,6 +1134,7 @@ Public Class nssScenario
         Dim p As nssParameter
         Dim CurUserVal As Double
         Try
+            pExtrapolated = False 'set again below when this run extrapolates the 500-year value
             If ROI Then
                 ReDim IntervalDischarge(aAllReturns.Count - 1)
                 ReDim lIntervalDischarge(aAllReturns.Count - 1)
@@ -1269,7 +1270,7 @@ Public Class nssScenario
                                     xMatrix = CurDepVar.PopulateMatrix
                                     lVariance = xMatrix(1, 1)
                                     For VarIndex As Integer = 1 To ModelParser.VarTop
-                                        lVariance += xMatrix(VarIndex + 1, 1) * lX(VarIndex) ^ 2 + 2 * lX(VarIndex) * xMatrix(VarIndex + 1, VarIndex + 1)
+                                        lVariance += xMatrix(VarIndex + 1, VarIndex + 1) * lX(VarIndex) ^ 2 + 2 * lX(VarIndex) * xMatrix(VarIndex + 1, 1)
                                         For j As Integer = VarIndex To 2 Step -1
                                             lVariance += 2 * lX(VarIndex) * lX(j - 1) * xMatrix(j, VarIndex + 1)
                                         Next j
@@ -1307,12 +1308,13 @@ Public Class nssScenario
                                     Throw New ApplicationException("Found different tDist values")
                                 End If
                                 pSaveStdError(ReturnIndex) = Sqrt(lVariance)
-                                ' Logistic transform of value ± tDist·SE. For example, value 0,
-                                ' tDist 2 and SE 0.5 give 0.269 to 0.731.
-                                pSavePredInts(0, ReturnIndex) = Exp(IntervalDischarge(ReturnIndex) - lCurTDist * pSaveStdError(ReturnIndex) _
-                                                                   ) / (1 + Exp(IntervalDischarge(ReturnIndex) - lCurTDist * pSaveStdError(ReturnIndex)))
-                                pSavePredInts(1, ReturnIndex) = Exp(IntervalDischarge(ReturnIndex) + lCurTDist * pSaveStdError(ReturnIndex) _
-                                                                    ) / (1 + Exp(IntervalDischarge(ReturnIndex) + lCurTDist * pSaveStdError(ReturnIndex)))
+                                ' Logistic transform of the value's log-odds ± tDist·SE. For example,
+                                ' value 0.5 (log-odds 0), tDist 2 and SE 0.5 give 0.269 to 0.731.
+                                Dim lLogOdds As Double = Log(IntervalDischarge(ReturnIndex) / (1 - IntervalDischarge(ReturnIndex)))
+                                pSavePredInts(0, ReturnIndex) = Exp(lLogOdds - lCurTDist * pSaveStdError(ReturnIndex) _
+                                                                   ) / (1 + Exp(lLogOdds - lCurTDist * pSaveStdError(ReturnIndex)))
+                                pSavePredInts(1, ReturnIndex) = Exp(lLogOdds + lCurTDist * pSaveStdError(ReturnIndex) _
+                                                                    ) / (1 + Exp(lLogOdds + lCurTDist * pSaveStdError(ReturnIndex)))
                             End If
                         Else
                             Stat = "If StateMetric <> Me.Project.Metric"

@@ -18,8 +18,8 @@ Public Class nssWeight
 
     Private pIntervals() As String
     ''' <summary>
-    ''' Index of the last used interval slot; -1 means nothing has been set yet and the arrays are
-    ''' not allocated.
+    ''' Index of the last used interval slot; -1 means nothing has been set yet, and the first
+    ''' setter then allocates the arrays.
     ''' </summary>
     Private pIntervalsSet As Integer = -1
 
@@ -104,9 +104,10 @@ Public Class nssWeight
                         pAreaGaged = X("areagaged", "0")
                     End If
                     ' Arrays are sized from the number of intervals in the text, so a long list
-                    ' needs no enlarging.
+                    ' needs no enlarging. Intervals held before are dropped.
                     pMaxIntervals = X.SubElements.Count
                     InitArrays()
+                    pIntervalsSet = -1
                     For Each XSub In X.SubElements
                         ' A missing year attribute puts the value under interval "1".
                         lInterval = XSub.AttributeValue("year", "1")
@@ -139,10 +140,11 @@ Public Class nssWeight
     End Sub
 
     ''' <summary>
-    ''' Doubles capacity and keeps existing entries, e.g. bound 10 becomes 20.
+    ''' Doubles capacity and keeps existing entries, e.g. bound 10 (11 slots) becomes 21 (22
+    ''' slots), and bound 0 becomes 1.
     ''' </summary>
     Private Sub EnlargeArrays()
-        pMaxIntervals = pMaxIntervals * 2
+        pMaxIntervals = pMaxIntervals * 2 + 1
         ReDim Preserve pGagedValue(pMaxIntervals)
         ReDim Preserve pGagedYears(pMaxIntervals)
         ReDim Preserve pGagedVariance(pMaxIntervals)
@@ -273,7 +275,7 @@ Public Class nssWeight
             End If
         Next
         ' After the loop, i is one past the last used slot. Growth starts once i reaches the upper
-        ' bound, e.g. at 10 the bound becomes 20.
+        ' bound, e.g. at 10 the bound becomes 21.
         If i >= pMaxIntervals Then EnlargeArrays()
         pIntervals(i) = Interval
         pGagedValue(i) = GagedValue

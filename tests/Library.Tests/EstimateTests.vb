@@ -22,10 +22,23 @@ Public Class EstimateTests
     'Piedmont PK2 at 10 square miles and 45 inches
     Private ReadOnly Q2 As Double = 0.28 * 10 ^ 0.72 * 45 ^ 1.4
 
-    Friend Shared Function Load(ByVal aXml As String) As nssProject
+    ''' <summary>Loads the project on the sample database, or on a copy of it changed by the SQL given.</summary>
+    Friend Shared Function Load(ByVal aXml As String, ByVal ParamArray aSql() As String) As nssProject
         ssMessageBox("SUPPRESSMESSAGES")
+        Dim lFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NSSv6.mdb")
+        If aSql.Length > 0 Then
+            Dim lCopy As String = Path.Combine(NewTempDir(), "NSSv6.mdb")
+            File.Copy(lFile, lCopy)
+            lFile = lCopy
+            Using lDB As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & lFile)
+                lDB.Open()
+                For Each lSql As String In aSql
+                    Call New Mono.Data.Sqlite.SqliteCommand(lSql, lDB).ExecuteNonQuery()
+                Next
+            End Using
+        End If
         Dim lProject As New nssProject
-        lProject.LoadNSSdatabase(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NSSv6.mdb"))
+        lProject.LoadNSSdatabase(lFile)
         lProject.XML = aXml
         Return lProject
     End Function
@@ -73,6 +86,9 @@ Public Class EstimateTests
         Dim lText As String = lRural.EstimateString
         Assert.Contains("*Extrapolated value", lText)
         Assert.Contains("maximum: 1100 (for C&B region 3)", lText)
+        ' Given a 500-year equation, the same scenario no longer marks its last value as extrapolated
+        lRural.UserRegions(0).Region.DepVarByName("PK500").Equation = "0.0025*DRNAREA^0.8*PRECIP^1.1"
+        Assert.DoesNotContain("Extrapolated", lRural.EstimateString)
         ' National urban equations are in English units: 50 km2, 20 ft/mi, 2 in, rural flow in ft3/s
         Dim lUrban As nssScenario = lProject.UrbanScenarios(0)
         Dim lExpected As Double = 0.5 * (50 / 2.589988) ^ 0.21 * 20 ^ 0.17 * 5 ^ 2.04 * 7 ^ -0.32 * 28 ^ 0.15 * (lQ2 / 0.028317) ^ 0.47
@@ -137,6 +153,55 @@ Public Class EstimateTests
             Assert.Contains(lPart, lReport)
         Next
         Assert.DoesNotContain("Error:", lReport)
+        ' Names with markup characters read back; a current scenario past the end is the last one
+        lProject = Load(East.Replace("metric=""False"">", "metric=""False"" currentrural=""9"" currenturban=""1"">"))
+        Assert.Equal({3, 0}, {lProject.CurrentRuralScenario, lProject.CurrentUrbanScenario})
+        lProject.Name = "A & ""B"" <1>"
+        lProject.RuralScenarios(0).Name = "Rural & ""one"""
+        lAgain = Load(lProject.XML)
+        Assert.Equal(lProject.Name, lAgain.Name)
+        Assert.Equal(4, lAgain.RuralScenarios.Count)
+        Assert.Same(lAgain.RuralScenarios(0), lAgain.UrbanScenarios(0).RuralScenario)
+        Assert.Contains("currentrural=""3""", lAgain.XML)
+    End Sub
+
+    <Fact>
+    Public Sub WeightingByAreaRefusesRegionsWhoseAreaExponentsDiffer()
+        ' A third region with Piedmont's PK2 area exponent, 0.7, after Coastal Plain's 0.62
+        Dim lProject As nssProject = Load(East.Replace("<NSSRegion name=""Coastal Plain"" DRNAREA=""40""/>",
+                                                       "<NSSRegion name=""Coastal Plain"" DRNAREA=""20""/><NSSRegion name=""Sandhills"" DRNAREA=""20""/>"),
+                                          "INSERT INTO Regions VALUES (7, '01', 'Sandhills', 0, 0, 0, 0, 0, 1)",
+                                          "INSERT INTO Parameters VALUES (12, 7, 40, 'Drainage Area', 1, 100, 1)",
+                                          "INSERT INTO DepVars (DepVarID, RegionID, StatisticLabelID, EquivYears, ExpDA, Equation, OrderIndex) VALUES (26, 7, 1, 4, 0.7, '50*DRNAREA^0.7', 1)")
+        Dim lScenario As nssScenario = lProject.RuralScenarios(1)
+        Assert.Equal(3, lScenario.UserRegions.Count)
+        lScenario.Weight.XML = "<weight type=""3"" areagaged=""90""><weightinterval year=""PK2"" gagedvalue=""900"" gagedyears=""10""/></weight>"
+        Dim lPK2 As New atcCollection
+        lPK2.Add("PK2", True)
+        Assert.Throws(Of ApplicationException)(Function() lScenario.EquivalentYears(lPK2))
+    End Sub
+
+    <Fact>
+    Public Sub ProbabilityIntervalsComeFromTheCovarianceOnTheLogOdds()
+        ' Eastland Zero Flow with intervals on, t 2, and a covariance M of its terms 1, ln(DRNAREA), ln(PRECIP)
+        Dim M(,) As Double = {{0.5, -0.01, -0.1}, {-0.01, 0.02, 0.001}, {-0.1, 0.001, 0.03}}
+        Dim x() As Double = {1, Log(10), Log(45)}
+        Dim lSql As New List(Of String) From {"UPDATE Regions SET PredInt = 1 WHERE RegionID = 4",
+                                              "UPDATE DepVars SET t = 2, XiVector = '1,ln(DRNAREA),ln(PRECIP)' WHERE DepVarID = 10"}
+        Dim lVariance As Double = 0
+        For i As Integer = 0 To 2
+            For j As Integer = 0 To 2
+                lSql.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "INSERT INTO Covariance VALUES (10, {0}, {1}, {2})", i + 1, j + 1, M(i, j)))
+                lVariance += x(i) * M(i, j) * x(j)
+            Next
+        Next
+        Dim lProb As nssScenario = Load(East, lSql.ToArray).RuralScenarios(3)
+        Dim lReturns As atcCollection = lProb.AllDepVars
+        Dim z As Double = Log(1 / lProb.Discharges(lReturns)(0) - 1) 'log-odds of the estimate, negated
+        Dim SE As Double = Sqrt(lVariance)
+        Assert.Equal(SE, lProb.StdError(lReturns)(0), 6)
+        Assert.Equal(1 / (1 + Exp(z + 2 * SE)), lProb.PredInts(lReturns)(0, 0), 6)
+        Assert.Equal(1 / (1 + Exp(z - 2 * SE)), lProb.PredInts(lReturns)(1, 0), 6)
     End Sub
 
     <Fact>

@@ -98,4 +98,18 @@ Public Class RuleTests
         Assert.InRange(nss500(q, t) / 10 ^ (2 + 0.3 * gausex(0.002F)), 0.995, 1.005)
         Assert.Equal(0, nss500({100, 200}, {2, 10}))
     End Sub
+
+    <Fact>
+    Public Sub WeightXmlReplacesTheIntervalsHeldAndAWeightWithoutIntervalsTakesNewOnes()
+        Dim lWeight As New nssWeight
+        lWeight.XML = "<weight type=""1""><weightinterval year=""PK2"" gagedvalue=""250"" gagedyears=""10""/>" &
+            "<weightinterval year=""PK10"" gagedvalue=""600"" gagedyears=""10""/><weightinterval year=""PK100"" gagedvalue=""1500"" gagedyears=""10""/></weight>"
+        lWeight.XML = "<weight type=""1""><weightinterval year=""PK500"" gagedvalue=""2500"" gagedyears=""12""/></weight>"
+        Assert.Equal(2500, lWeight.GetGagedValue("PK500"))
+        Assert.Equal(2, Split(lWeight.XML, "weightinterval").Length)
+        lWeight.XML = "<weight type=""1""></weight>"
+        lWeight.SetGagedValue("PK2", 250)
+        lWeight.SetGagedValue("PK10", 600)
+        Assert.Equal(600, lWeight.GetGagedValue("PK10"))
+    End Sub
 End Class
