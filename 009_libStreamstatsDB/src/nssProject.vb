@@ -338,7 +338,7 @@ errorhandler:
 
         For Each ur As userRegion In aScenario.UserRegions
             retval = retval & "<NSSRegion"
-            retval = retval & " name=""" & ur.Region.Name & """"
+            retval = retval & " name=""" & System.Security.SecurityElement.Escape(ur.Region.Name) & """"
             For Each up As userParameter In ur.UserParms
                 retval = retval & " " & up.Parameter.NSSName & "=""" & up.GetValue(State.Metric) & """"
             Next

@@ -154,12 +154,14 @@ Public Class EstimateTests
         Next
         Assert.DoesNotContain("Error:", lReport)
         ' Names with markup characters read back; a current scenario past the end is the last one
-        lProject = Load(East.Replace("metric=""False"">", "metric=""False"" currentrural=""9"" currenturban=""1"">"))
+        Dim lRename As String = "UPDATE Regions SET RegionName = 'Coastal & Plain' WHERE RegionName = 'Coastal Plain'"
+        lProject = Load(East.Replace("metric=""False"">", "metric=""False"" currentrural=""9"" currenturban=""1"">").Replace("Coastal Plain", "Coastal &amp; Plain"), lRename)
         Assert.Equal({3, 0}, {lProject.CurrentRuralScenario, lProject.CurrentUrbanScenario})
         lProject.Name = "A & ""B"" <1>"
         lProject.RuralScenarios(0).Name = "Rural & ""one"""
-        lAgain = Load(lProject.XML)
+        lAgain = Load(lProject.XML, lRename)
         Assert.Equal(lProject.Name, lAgain.Name)
+        Assert.Equal(2, lAgain.RuralScenarios(1).UserRegions.Count)
         Assert.Equal(4, lAgain.RuralScenarios.Count)
         Assert.Same(lAgain.RuralScenarios(0), lAgain.UrbanScenarios(0).RuralScenario)
         Assert.Contains("currentrural=""3""", lAgain.XML)
