@@ -107,7 +107,6 @@ Public Class nssWeight
                     ' needs no enlarging. Intervals held before are dropped.
                     pMaxIntervals = X.SubElements.Count
                     InitArrays()
-                    pIntervalsSet = -1
                     For Each XSub In X.SubElements
                         ' A missing year attribute puts the value under interval "1".
                         lInterval = XSub.AttributeValue("year", "1")
@@ -126,9 +125,10 @@ Public Class nssWeight
 
     ''' <summary>
     ''' ReDim takes an upper bound, so each array gets pMaxIntervals + 1 slots. Earlier contents are
-    ''' discarded.
+    ''' discarded, and no slot counts as used.
     ''' </summary>
     Private Sub InitArrays()
+        pIntervalsSet = -1
         ReDim pGagedValue(pMaxIntervals)
         ReDim pGagedYears(pMaxIntervals)
         ReDim pGagedVariance(pMaxIntervals)
