@@ -27,9 +27,7 @@ namespace RAS503
         {
             if (this.m_ComputeProgressEventDelegate != null)
             {
-                // Reads the field once, so the null check and the call use the same delegate.
-                __HECRASController_ComputeProgressEventEventHandler handler2 = this.m_ComputeProgressEventDelegate;
-                handler2(progress);
+                this.m_ComputeProgressEventDelegate(progress);
             }
         }
 
@@ -37,8 +35,7 @@ namespace RAS503
         {
             if (this.m_ComputeMessageEventDelegate != null)
             {
-                __HECRASController_ComputeMessageEventEventHandler handler2 = this.m_ComputeMessageEventDelegate;
-                handler2(message);
+                this.m_ComputeMessageEventDelegate(message);
             }
         }
 
@@ -46,8 +43,7 @@ namespace RAS503
         {
             if (this.m_ComputeCompleteDelegate != null)
             {
-                __HECRASController_ComputeCompleteEventHandler handler2 = this.m_ComputeCompleteDelegate;
-                handler2();
+                this.m_ComputeCompleteDelegate();
             }
         }
 
