@@ -21,16 +21,12 @@ namespace RAS501{
 	
 		private void Init()
 		{
-			IConnectionPoint tempConnectionPoint = null;
-			Guid tmpGuid = new Guid(new byte[] { 0x59, 0xe3, 0xbf, 0x31, 0xb, 0x62, 0x8, 0x40, 0x97, 0xa0, 0x28, 0x7d, 0x48, 0xc6, 0x3a, 0x4c });
-			m_ConnectionPointContainer.FindConnectionPoint(ref tmpGuid, out tempConnectionPoint);
-			m_ConnectionPoint = (IConnectionPoint) tempConnectionPoint;
+			IConnectionPoint connectionPoint = null;
+			Guid eventIid = new Guid(new byte[] { 0x59, 0xe3, 0xbf, 0x31, 0xb, 0x62, 0x8, 0x40, 0x97, 0xa0, 0x28, 0x7d, 0x48, 0xc6, 0x3a, 0x4c });
+			m_ConnectionPointContainer.FindConnectionPoint(ref eventIid, out connectionPoint);
+			m_ConnectionPoint = connectionPoint;
 			m_aEventSinkHelpers = new ArrayList();
 		}
-
-		// Methods
-
-		// Instance API
 
 		public void add_ComputeProgressEvent(__HECRASController_ComputeProgressEventEventHandler handler)
 		{
@@ -71,7 +67,7 @@ namespace RAS501{
 					{
 						__HECRASController_SinkHelper helper = (__HECRASController_SinkHelper) m_aEventSinkHelpers[i];
 						if ((helper.m_ComputeProgressEventDelegate != null) && 
-							((bool)(helper.m_ComputeProgressEventDelegate.Equals(handler))) == true)
+							helper.m_ComputeProgressEventDelegate.Equals(handler))
 						{
 							m_aEventSinkHelpers.RemoveAt(i);
 							m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -130,7 +126,7 @@ namespace RAS501{
 					{
 						__HECRASController_SinkHelper helper = (__HECRASController_SinkHelper) m_aEventSinkHelpers[i];
 						if ((helper.m_ComputeMessageEventDelegate != null) && 
-							((bool)(helper.m_ComputeMessageEventDelegate.Equals(handler))) == true)
+							helper.m_ComputeMessageEventDelegate.Equals(handler))
 						{
 							m_aEventSinkHelpers.RemoveAt(i);
 							m_ConnectionPoint.Unadvise(helper.m_dwCookie);
@@ -183,7 +179,7 @@ namespace RAS501{
 					{
 						__HECRASController_SinkHelper helper = (__HECRASController_SinkHelper) m_aEventSinkHelpers[i];
 						if ((helper.m_ComputeCompleteDelegate != null) && 
-							((bool)(helper.m_ComputeCompleteDelegate.Equals(handler))) == true)
+							helper.m_ComputeCompleteDelegate.Equals(handler))
 						{
 							m_aEventSinkHelpers.RemoveAt(i);
 							m_ConnectionPoint.Unadvise(helper.m_dwCookie);
