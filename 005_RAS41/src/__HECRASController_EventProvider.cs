@@ -41,7 +41,7 @@ namespace RAS41
 				57
 			}));
 			m_ConnectionPointContainer.FindConnectionPoint(ref eventsGuid, out cPoint);
-			m_ConnectionPoint = (IConnectionPoint)cPoint;
+			m_ConnectionPoint = cPoint;
 			m_aEventSinkHelpers = new ArrayList();
 		}
 
@@ -60,11 +60,11 @@ namespace RAS41
 				// Each handler gets its own sink and cookie, so removing a handler detaches only
 				// that sink.
 				__HECRASController_SinkHelper sinkHelper = new __HECRASController_SinkHelper();
-				int num = 0;
+				int cookie = 0;
 				// If Advise throws, nothing is added to the list.
-				m_ConnectionPoint.Advise(sinkHelper, out num);
-				sinkHelper.m_dwCookie = num;
-				sinkHelper.m_ComputeProgressBarDelegate = (__HECRASController_ComputeProgressBarEventHandler)Delegate.Combine(sinkHelper.m_ComputeProgressBarDelegate, value);
+				m_ConnectionPoint.Advise(sinkHelper, out cookie);
+				sinkHelper.m_dwCookie = cookie;
+				sinkHelper.m_ComputeProgressBarDelegate = value;
 				m_aEventSinkHelpers.Add(sinkHelper);
 			}
 			finally
@@ -87,17 +87,17 @@ namespace RAS41
 				if (m_aEventSinkHelpers != null)
 				{
 					int count = m_aEventSinkHelpers.Count;
-					int num = 0;
+					int index = 0;
 					if (0 < count)
 					{
 						do
 						{
-							__HECRASController_SinkHelper sinkHelper = (__HECRASController_SinkHelper)m_aEventSinkHelpers[num];
+							__HECRASController_SinkHelper sinkHelper = (__HECRASController_SinkHelper)m_aEventSinkHelpers[index];
 							// Only the first sink whose handler equals the given delegate is
 							// removed.
 							if (sinkHelper.m_ComputeProgressBarDelegate != null && sinkHelper.m_ComputeProgressBarDelegate.Equals(value))
 							{
-								m_aEventSinkHelpers.RemoveAt(num);
+								m_aEventSinkHelpers.RemoveAt(index);
 								m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
 								// The count was taken before RemoveAt, so this means the list is
 								// now empty. Releasing here makes the next add call Init again.
@@ -109,9 +109,9 @@ namespace RAS41
 								}
 								break;
 							}
-							num++;
+							index++;
 						}
-						while (num < count);
+						while (index < count);
 					}
 				}
 			}
@@ -135,10 +135,10 @@ namespace RAS41
 					Init();
 				}
 				__HECRASController_SinkHelper sinkHelper = new __HECRASController_SinkHelper();
-				int num = 0;
-				m_ConnectionPoint.Advise(sinkHelper, out num);
-				sinkHelper.m_dwCookie = num;
-				sinkHelper.m_ComputeProgressMessageDelegate = (__HECRASController_ComputeProgressMessageEventHandler)Delegate.Combine(sinkHelper.m_ComputeProgressMessageDelegate, value);
+				int cookie = 0;
+				m_ConnectionPoint.Advise(sinkHelper, out cookie);
+				sinkHelper.m_dwCookie = cookie;
+				sinkHelper.m_ComputeProgressMessageDelegate = value;
 				m_aEventSinkHelpers.Add(sinkHelper);
 			}
 			finally
@@ -159,15 +159,15 @@ namespace RAS41
 				if (m_aEventSinkHelpers != null)
 				{
 					int count = m_aEventSinkHelpers.Count;
-					int num = 0;
+					int index = 0;
 					if (0 < count)
 					{
 						do
 						{
-							__HECRASController_SinkHelper sinkHelper = (__HECRASController_SinkHelper)m_aEventSinkHelpers[num];
+							__HECRASController_SinkHelper sinkHelper = (__HECRASController_SinkHelper)m_aEventSinkHelpers[index];
 							if (sinkHelper.m_ComputeProgressMessageDelegate != null && sinkHelper.m_ComputeProgressMessageDelegate.Equals(value))
 							{
-								m_aEventSinkHelpers.RemoveAt(num);
+								m_aEventSinkHelpers.RemoveAt(index);
 								m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
 								if (count <= 1)
 								{
@@ -177,9 +177,9 @@ namespace RAS41
 								}
 								break;
 							}
-							num++;
+							index++;
 						}
-						while (num < count);
+						while (index < count);
 					}
 				}
 			}
