@@ -20,17 +20,14 @@ namespace RAS400 {
             // The unused delegate on a helper stays null, so the other event's callback does
             // nothing on that helper.
             if (m_ComputeProgressBarDelegate != null) m_ComputeProgressBarDelegate.Invoke(progress);
-            return;
         }
         public void ComputeProgressMessage(string message) {
             if (m_ComputeProgressMessageDelegate != null) m_ComputeProgressMessageDelegate.Invoke(message);
-            return;
         }
         internal __HECRASController_SinkHelper() {
             m_dwCookie = 0;
             m_ComputeProgressBarDelegate = null;
             m_ComputeProgressMessageDelegate = null;
-            return;
         }
     }
 }
@@ -72,7 +69,6 @@ namespace RAS400 {
             m_ConnectionPointContainer.FindConnectionPoint(ref eventIid, out connectionPoint);
             m_ConnectionPoint = connectionPoint;
             m_aEventSinkHelpers = new ArrayList();
-            return;
         }
         public void add_ComputeProgressBar(__HECRASController_ComputeProgressBarEventHandler handler) {
             // Add and remove lock on this instance, so Init and the helper list are never touched
@@ -175,14 +171,12 @@ namespace RAS400 {
             // The cast throws if the source does not implement IConnectionPointContainer. No
             // connection point is looked up until the first add.
             m_ConnectionPointContainer = (IConnectionPointContainer)eventSource;
-            return;
         }
         public void Dispose() {
             // Runs the finalization logic now, then suppresses the later finalizer call so it runs
             // only once.
             Finalize();
             GC.SuppressFinalize(this);
-            return;
         }
     }
 }
