@@ -56,38 +56,37 @@ Module wmsnss
     Public Sub Main()
 
         Dim TakeMetric As Boolean
-        Dim ProduceMetric As Boolean
+        Dim ProduceUrban As Boolean
         Dim TakeUrban As Boolean
-        Dim Doable As Boolean
+        Dim ProduceRural As Boolean
         Dim ReportWeights As Boolean 'report weights to be determined later,
         'when it is cetrtain that the model has taken care of regression case outputs.
         'This is needed because we now allow users to label some years as "Not Used" for regression
         'as a state-specific condition
         Dim AreaSQMI As Double
-        Dim GageDischargeWTD As Double
-        Dim Dischargesamp() As Double
-        Dim PUnits As Double
+        Dim GagedYears As Double
+        Dim GagedDischarges() As Double
+        Dim ParamValue As Double
         Dim ArgLength As Short 'length of argument after modeltype
         Dim FileNum As Short
         Dim RegCrippen As Integer
-        Dim NumberOfRows As Integer
-        Dim NumberOfYears As Integer
-        Dim CurScenario As Integer
-        Dim Window As String
+        Dim Index As Integer
+        Dim NumberOfWeights As Integer
+        Dim ProjectPath As String
         Dim LoadTyp As String
         Dim AppDB As String
         Dim InputFile As String 'inputfile name
-        Dim Regress As String
-        Dim Temp As String 'output file name
+        Dim MetricStr As String
+        Dim OutputFile As String 'output file name
         Dim Param As String
         Dim RegName As String
         Dim WeightGage() As String
-        Dim NSMSTr As String
-        Dim StateName As String
+        Dim RuralStr As String
+        Dim StateCode As String
         Dim TypeStr As String
-        Dim Abbrev As String
-        Dim FilToClose As String
-        Dim ws As String 'Changes needed to read in new project type format.
+        Dim UrbanStr As String
+        Dim RegionUrbanStr As String
+        Dim ProjectXML As String 'Changes needed to read in new project type format.
 
         Dim Parameter As libStreamstatsDB.nssParameter
         Dim Region As libStreamstatsDB.nssRegion
@@ -109,19 +108,19 @@ Module wmsnss
         '-----------------------------------------------
         'main program starts here
         '----------------------------------------------
-        Window = Command()
-        Window = Trim(Window)
-        ArgLength = CShort(Len(Window))
+        ProjectPath = Command()
+        ProjectPath = Trim(ProjectPath)
+        ArgLength = Len(ProjectPath)
         ' An empty command line does nothing and shows no message.
         If ArgLength <> 0 Then
 
             ' Both flags are exactly five characters. The rest is the project path without an
             ' extension; for example, -runp "C:\proj\basin" reads C:\proj\basin.inp and writes
             ' C:\proj\basin.tmp.
-            LoadTyp = Mid(Window, 1, 5)
+            LoadTyp = Mid(ProjectPath, 1, 5)
             ' get rid of the command line flag
-            Window = Mid(Window, 6)
-            Window = Window.Replace("""", "").Trim
+            ProjectPath = Mid(ProjectPath, 6)
+            ProjectPath = ProjectPath.Replace("""", "").Trim
 
             ' Flag comparison is case-insensitive.
             LoadTyp = LCase(LoadTyp)
@@ -148,7 +147,7 @@ Module wmsnss
                         Dim separator As Char() = "\/".ToCharArray
                         ' The database is copied beside the project file; for example, C:\proj\basin
                         ' gives C:\proj\NSS_v6.mdb, and basin (no folder) NSS_v6.mdb in the current folder.
-                        DefaultDB = Window.Substring(0, Window.LastIndexOfAny(separator) + 1)
+                        DefaultDB = ProjectPath.Substring(0, ProjectPath.LastIndexOfAny(separator) + 1)
                         DefaultDB &= "NSS_v6.mdb"
                         Try
                             FileCopy(AppDB, DefaultDB)
@@ -164,17 +163,17 @@ Module wmsnss
 
                     Project.XML = "<NSSproject name=""Unnamed"" username="""" state=""01"" metric=""False"" currentrural=""0"" currenturban=""0""></NSSproject>" 'to satisfy Project.xml.set().
 
-                    Temp = Window & ".tmp"
-                    FileNum = CShort(FreeFile())
+                    OutputFile = ProjectPath & ".tmp"
+                    FileNum = FreeFile()
 
-                    FileOpen(FileNum, Temp, OpenMode.Output)
+                    FileOpen(FileNum, OutputFile, OpenMode.Output)
 
-                    For NumberOfRows = 0 To Project.DB.States.Count - 1
+                    For Index = 0 To Project.DB.States.Count - 1
 
                         ' WriteLine writes comma-separated fields with strings in quotes, which
                         ' the caller reads back as one record per line.
-                        WriteLine(FileNum, "newstate", Project.DB.States(NumberOfRows).Name, Project.DB.States(NumberOfRows).Abbrev, Project.DB.States(NumberOfRows).code)
-                        For Each Region In Project.DB.States(NumberOfRows).Regions
+                        WriteLine(FileNum, "newstate", Project.DB.States(Index).Name, Project.DB.States(Index).Abbrev, Project.DB.States(Index).code)
+                        For Each Region In Project.DB.States(Index).Regions
 
                             WriteLine(FileNum, "newregion", Region.Name, _
                                             VB6.Format(Region.Urban), _
@@ -231,7 +230,7 @@ Module wmsnss
                     Catch ex As Exception
                         ' Try to get the user to copy the nss_v6.mdb to the project folder
                         Dim separator As Char() = "\/".ToCharArray
-                        DefaultDB = Window.Substring(0, Window.LastIndexOfAny(separator) + 1)
+                        DefaultDB = ProjectPath.Substring(0, ProjectPath.LastIndexOfAny(separator) + 1)
                         DefaultDB &= "NSS_v6.mdb"
                         Try
                             FileCopy(AppDB, DefaultDB)
@@ -245,22 +244,22 @@ Module wmsnss
                     End Try
 
 
-                    ' ProduceMetric is still False here, so Doable starts True. Without a newstate
+                    ' ProduceUrban is still False here, so ProduceRural starts True. Without a newstate
                     ' record, the rural results are written.
-                    Doable = Not ProduceMetric
+                    ProduceRural = Not ProduceUrban
                     ' -1 means no regcrippenbue record was read, and the scenario keeps its own
                     ' value.
                     RegCrippen = -1
 
-                    InputFile = Window & ".inp" 'inputfile name
-                    FileNum = CShort(FreeFile())
+                    InputFile = ProjectPath & ".inp" 'inputfile name
+                    FileNum = FreeFile()
 
                     FileOpen(FileNum, InputFile, OpenMode.Input)
 
                     ' The project XML is built as one string while records arrive. This opening
                     ' tag stays unclosed until newstate adds the state attributes and ">", so
                     ' newstate must be the first record.
-                    ws = "<NSSproject name=""Unnamed"" username="""" " 'changed to hold new project type.
+                    ProjectXML = "<NSSproject name=""Unnamed"" username="""" " 'changed to hold new project type.
 
                     While Not EOF(FileNum)
 
@@ -268,85 +267,84 @@ Module wmsnss
                         Select Case TypeStr
 
                             Case "newstate"
-                                Input(FileNum, StateName)
-                                Input(FileNum, NSMSTr)
-                                Input(FileNum, Abbrev)
+                                Input(FileNum, StateCode)
+                                Input(FileNum, RuralStr)
+                                Input(FileNum, UrbanStr)
                                 Input(FileNum, AreaSQMI)
-                                Input(FileNum, Regress)
-                                ' The field names do not match their use here: the second field
-                                ' (NSMSTr) turns on rural output, the third (Abbrev) turns on
-                                ' urban output, the fourth is the area written to each scenario,
-                                ' and the fifth (Regress) sets the metric attribute. Only the
-                                ' exact text "True" counts as true.
-                                Doable = NSMSTr = "True"
-                                ProduceMetric = Abbrev = "True"
-                                TakeMetric = Regress = "True"
+                                Input(FileNum, MetricStr)
+                                ' The first field is the state code, the second turns on rural
+                                ' output, the third urban output, the fourth is the area written
+                                ' to each scenario, and the fifth sets the metric attribute. Only
+                                ' the exact text "True" counts as true.
+                                ProduceRural = RuralStr = "True"
+                                ProduceUrban = UrbanStr = "True"
+                                TakeMetric = MetricStr = "True"
                                 ' When both rural and urban are on, the rural scenario opens
                                 ' first, and a later newregion whose flag is True closes it and
                                 ' opens the urban one. Urban alone opens the urban scenario
                                 ' directly. When neither is on, a rural scenario is still opened.
-                                If Doable And ProduceMetric Then
-                                    ws = ws & "state=""" & StateName & """ metric=""" & VB6.Format(TakeMetric) & """ currentrural=""1"" currenturban=""1"">" & _
+                                If ProduceRural And ProduceUrban Then
+                                    ProjectXML = ProjectXML & "state=""" & StateCode & """ metric=""" & VB6.Format(TakeMetric) & """ currentrural=""1"" currenturban=""1"">" & _
                                     "<NSSScenario name=""Rural 1"" urban=""False"" area=""" & VB6.Format(AreaSQMI) & """>"
 
-                                ElseIf ProduceMetric Then
-                                    ws = ws & "state=""" & StateName & """ metric=""" & VB6.Format(TakeMetric) & """ currentrural=""0"" currenturban=""1"">" & _
+                                ElseIf ProduceUrban Then
+                                    ProjectXML = ProjectXML & "state=""" & StateCode & """ metric=""" & VB6.Format(TakeMetric) & """ currentrural=""0"" currenturban=""1"">" & _
                                     "<NSSScenario name=""Urban 1"" urban=""True"" area=""" & VB6.Format(AreaSQMI) & """>"
                                 Else
-                                    ws = ws & "state=""" & StateName & """ metric=""" & VB6.Format(TakeMetric) & """ currentrural=""1"" currenturban=""0"">" & _
+                                    ProjectXML = ProjectXML & "state=""" & StateCode & """ metric=""" & VB6.Format(TakeMetric) & """ currentrural=""1"" currenturban=""0"">" & _
                                     "<NSSScenario name=""Rural 1"" urban=""False"" area=""" & VB6.Format(AreaSQMI) & """>"
                                 End If
                             Case "newregion"
                                 Input(FileNum, RegName)
-                                Input(FileNum, FilToClose)
-                                TakeUrban = FilToClose = "True"
+                                Input(FileNum, RegionUrbanStr)
+                                TakeUrban = RegionUrbanStr = "True"
                                 If TakeUrban Then
                                     ' This closes the open scenario and starts the urban one,
                                     ' linked to "Rural 1" by ruralname. Regions listed before this
                                     ' record belong to the rural scenario, and this one and later
                                     ' ones belong to the urban scenario.
-                                    ws = ws & "</NSSScenario><NSSScenario name=""Urban 1"" ruralname=""Rural 1"" urban=""True"" area=""" & VB6.Format(AreaSQMI) & """>"
+                                    ProjectXML = ProjectXML & "</NSSScenario><NSSScenario name=""Urban 1"" ruralname=""Rural 1"" urban=""True"" area=""" & VB6.Format(AreaSQMI) & """>"
                                 End If
                                 ' The tag is left open so that newparameter records can append
                                 ' attributes; endregion closes it with "/>".
-                                ws = ws & "<NSSRegion name=""" & RegName & """"
+                                ProjectXML = ProjectXML & "<NSSRegion name=""" & RegName & """"
                             Case "newparameter"
                                 Input(FileNum, Param)
-                                Input(FileNum, PUnits)
+                                Input(FileNum, ParamValue)
                                 ' The parameter code becomes an XML attribute name. For example,
                                 ' code DRNAREA with value 12.5 adds DRNAREA="12.5". Parameter
                                 ' records in the input file use the keyword "newparameter".
-                                ws = ws & " " & Param & "=""" & VB6.Format(PUnits) & """"
+                                ProjectXML = ProjectXML & " " & Param & "=""" & VB6.Format(ParamValue) & """"
                             Case "endregion"
-                                ws = ws & "/>"
+                                ProjectXML = ProjectXML & "/>"
                             Case "endstate"
                                 ' This closes both the scenario and the project, so one input file
                                 ' holds one state.
-                                ws = ws & "</NSSScenario></NSSproject>"
+                                ProjectXML = ProjectXML & "</NSSScenario></NSSproject>"
                             Case "regcrippenbue"
                                 Input(FileNum, RegCrippen)
                             Case "weighteddischarges"
                                 ' Record layout: a count, then gaged years shared by every entry,
                                 ' then that many pairs of code and discharge.
-                                Input(FileNum, NumberOfYears)
-                                Input(FileNum, GageDischargeWTD)
+                                Input(FileNum, NumberOfWeights)
+                                Input(FileNum, GagedYears)
                                 ' A count of zero or less reads no pairs and leaves weighting off.
-                                If NumberOfYears > 0 Then
+                                If NumberOfWeights > 0 Then
                                     ReportWeights = True
-                                    ' ReDim gives NumberOfYears + 1 slots; only slots 0 to
-                                    ' NumberOfYears - 1 are filled and used.
-                                    ReDim WeightGage(NumberOfYears)
-                                    ReDim Dischargesamp(NumberOfYears)
+                                    ' ReDim gives NumberOfWeights + 1 slots; only slots 0 to
+                                    ' NumberOfWeights - 1 are filled and used.
+                                    ReDim WeightGage(NumberOfWeights)
+                                    ReDim GagedDischarges(NumberOfWeights)
 
-                                    For CurScenario = 0 To NumberOfYears - 1
-                                        Input(FileNum, WeightGage(CurScenario))
+                                    For Index = 0 To NumberOfWeights - 1
+                                        Input(FileNum, WeightGage(Index))
                                         ' Each code is stored with a "PK" prefix, so input "100"
                                         ' becomes "PK100". That is the key passed to SetGagedYears
                                         ' and SetGagedValue.
-                                        WeightGage(CurScenario) = "PK" & WeightGage(CurScenario)
-                                        Input(FileNum, Dischargesamp(CurScenario))
+                                        WeightGage(Index) = "PK" & WeightGage(Index)
+                                        Input(FileNum, GagedDischarges(Index))
 
-                                    Next CurScenario
+                                    Next Index
                                 End If
                             ' The loop keeps going after this message, so the rest of a bad record
                             ' is read as keywords and may raise more messages.
@@ -356,14 +354,14 @@ Module wmsnss
                     End While
                     FileClose(FileNum)
                     '---------------------------------------------------
-                    Project.XML = ws
+                    Project.XML = ProjectXML
 
-                    Temp = Window & ".tmp" 'output file name
+                    OutputFile = ProjectPath & ".tmp" 'output file name
 
-                    FileNum = CShort(FreeFile())
+                    FileNum = FreeFile()
 
-                    FileOpen(FileNum, Temp, OpenMode.Output)
-                    If Doable Then
+                    FileOpen(FileNum, OutputFile, OpenMode.Output)
+                    If ProduceRural Then
                         Scenario = Project.RuralScenarios(0)
 
                         If RegCrippen <> -1 Then
@@ -373,10 +371,10 @@ Module wmsnss
                         ' reflects them. They are applied only to the rural scenario.
                         If ReportWeights Then
                             Scenario.Weight.WeightType = 1
-                            For CurScenario = 0 To NumberOfYears - 1
-                                Scenario.Weight.SetGagedYears(WeightGage(CurScenario), GageDischargeWTD)
-                                Scenario.Weight.SetGagedValue(WeightGage(CurScenario), Dischargesamp(CurScenario))
-                            Next CurScenario
+                            For Index = 0 To NumberOfWeights - 1
+                                Scenario.Weight.SetGagedYears(WeightGage(Index), GagedYears)
+                                Scenario.Weight.SetGagedValue(WeightGage(Index), GagedDischarges(Index))
+                            Next Index
 
                         End If
                         WriteLine(FileNum, "ruralresults")
@@ -384,22 +382,22 @@ Module wmsnss
                         ' one value per line. For example, UBound 5 gives a count of 6.
                         WriteLine(FileNum, "discharges", UBound(Scenario.WeightedDischarges(Scenario.AllDepVars)) + 1)
 
-                        For NumberOfRows = 0 To UBound(Scenario.WeightedDischarges(Scenario.AllDepVars))
+                        For Index = 0 To UBound(Scenario.WeightedDischarges(Scenario.AllDepVars))
 
-                            WriteLine(FileNum, VB6.Format(Scenario.WeightedDischarges(Scenario.AllDepVars)(NumberOfRows)))
+                            WriteLine(FileNum, VB6.Format(Scenario.WeightedDischarges(Scenario.AllDepVars)(Index)))
 
                         Next
 
                         WriteLine(FileNum, "intervals", UBound(Scenario.Intervals(Scenario.AllDepVars)) + 1)
-                        For NumberOfRows = 0 To UBound(Scenario.Intervals(Scenario.AllDepVars))
-                            WriteLine(FileNum, VB6.Format(Scenario.Intervals(Scenario.AllDepVars)(NumberOfRows)))
+                        For Index = 0 To UBound(Scenario.Intervals(Scenario.AllDepVars))
+                            WriteLine(FileNum, VB6.Format(Scenario.Intervals(Scenario.AllDepVars)(Index)))
                         Next
 
                         WriteLine(FileNum, "equivalentyears", UBound(Scenario.EquivalentYears(Scenario.AllDepVars)) + 1)
 
-                        For NumberOfRows = 0 To UBound(Scenario.EquivalentYears(Scenario.AllDepVars))
+                        For Index = 0 To UBound(Scenario.EquivalentYears(Scenario.AllDepVars))
 
-                            WriteLine(FileNum, VB6.Format(Scenario.EquivalentYears(Scenario.AllDepVars)(NumberOfRows)))
+                            WriteLine(FileNum, VB6.Format(Scenario.EquivalentYears(Scenario.AllDepVars)(Index)))
                         Next
 
                         ' The estimate string is free text, so marker lines bound it for the
@@ -409,26 +407,26 @@ Module wmsnss
                         WriteLine(FileNum, "endestimatestring")
 
                     End If
-                    If ProduceMetric Then
+                    If ProduceUrban Then
                         Scenario = Project.UrbanScenarios(0)
 
                         WriteLine(FileNum, "urbanresults")
                         WriteLine(FileNum, "discharges", UBound(Scenario.WeightedDischarges(Scenario.AllDepVars)) + 1)
 
-                        For NumberOfRows = 0 To UBound(Scenario.WeightedDischarges(Scenario.AllDepVars))
-                            WriteLine(FileNum, VB6.Format(Scenario.WeightedDischarges(Scenario.AllDepVars)(NumberOfRows)))
+                        For Index = 0 To UBound(Scenario.WeightedDischarges(Scenario.AllDepVars))
+                            WriteLine(FileNum, VB6.Format(Scenario.WeightedDischarges(Scenario.AllDepVars)(Index)))
                         Next
 
                         WriteLine(FileNum, "intervals", UBound(Scenario.Intervals(Scenario.AllDepVars)) + 1)
-                        For NumberOfRows = 0 To UBound(Scenario.Intervals(Scenario.AllDepVars))
+                        For Index = 0 To UBound(Scenario.Intervals(Scenario.AllDepVars))
 
-                            WriteLine(FileNum, VB6.Format(Scenario.Intervals(Scenario.AllDepVars)(NumberOfRows)))
+                            WriteLine(FileNum, VB6.Format(Scenario.Intervals(Scenario.AllDepVars)(Index)))
 
                         Next
 
                         WriteLine(FileNum, "equivalentyears", UBound(Scenario.EquivalentYears(Scenario.AllDepVars)) + 1)
-                        For NumberOfRows = 0 To UBound(Scenario.EquivalentYears(Scenario.AllDepVars))
-                            WriteLine(FileNum, VB6.Format(Scenario.EquivalentYears(Scenario.AllDepVars)(NumberOfRows)))
+                        For Index = 0 To UBound(Scenario.EquivalentYears(Scenario.AllDepVars))
+                            WriteLine(FileNum, VB6.Format(Scenario.EquivalentYears(Scenario.AllDepVars)(Index)))
                         Next
 
                         WriteLine(FileNum, "estimatestring")
