@@ -104,20 +104,18 @@ Public Class Form1
             ' get dataset and data set name
             GetAndSaveDataFromWiki(north, south, east, west, fileName, webService, url, errFile)
         ElseIf wsArgument = "-ncdc" Then
-            Dim stormTrack As String
-            stormTrack = reader.ReadLine
-
-            Dim ncdcFileName As String
-            ncdcFileName = reader.ReadLine
-
             Dim jsonFile As String
-            jsonFile = reader.ReadLine  ' all json files for ncdc
+            jsonFile = reader.ReadLine
+
+            Dim webAddress As String
+            webAddress = reader.ReadLine
+
+            Dim errFile As String
+            errFile = reader.ReadLine
             reader.Close()
 
             Invoke(m_setProgress, "Retrieving data from NCDC...")
-            ' The arguments are taken by position, so the first line read becomes the output path
-            ' and the second the request address.
-            GetJsonFileData(stormTrack, ncdcFileName, jsonFile)
+            GetJsonFileData(jsonFile, webAddress, errFile)
         End If
 
         Invoke(m_setProgress, "Done")
