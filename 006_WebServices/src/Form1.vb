@@ -56,7 +56,6 @@ Public Class Form1
         arguments = Trim(arguments)
 
         ' support until we get this all coordinated again
-        Dim line As String
         Dim reader As StreamReader
         ' The switch ends at the first space and the path follows it, so "-launch C:\p.txt"
         ' splits into "-launch" and "C:\p.txt", "-ncdc C:\p.txt" into "-ncdc" and "C:\p.txt".
@@ -64,10 +63,9 @@ Public Class Form1
         Dim file As String
         file = Mid(arguments, Len(wsArgument) + 1)
         file = Trim(file).Trim(""""c)
-        line = file
         ' The parameter file is opened before the switch is checked, so a bad path throws here
         ' whichever branch was asked for.
-        reader = New StreamReader(line)
+        reader = New StreamReader(file)
         wsArgument = Trim(wsArgument)
         wsArgument = LCase(wsArgument)
 
