@@ -59,7 +59,7 @@ Public Class Form1
         Dim reader As StreamReader
         ' The switch ends at the first space and the path follows it, so "-launch C:\p.txt"
         ' splits into "-launch" and "C:\p.txt", "-ncdc C:\p.txt" into "-ncdc" and "C:\p.txt".
-        Dim wsArgument As String = Split(arguments, " ")(0) 'p3  
+        Dim wsArgument As String = Split(arguments, " ")(0)
         Dim file As String
         file = Mid(arguments, Len(wsArgument) + 1)
         file = Trim(file).Trim(""""c)
