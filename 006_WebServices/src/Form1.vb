@@ -151,7 +151,7 @@ Public Class Form1
             Invoke(m_setProgress, "Please wait while your data is being downloaded...")
 
             ' search for correct data set lines
-            Dim dataLines As String() ' array of wiki parsed data for a given line from web service
+            Dim fields As String() ' array of wiki parsed data for a given line from web service
             Dim foundWebService As Boolean = False ' assume webservice data is not available until we find it
 
             ' iterate through each position in lines array
@@ -163,10 +163,10 @@ Public Class Form1
                 If line.Contains("DATATYPE") Then
 
                     ' parse data for correct data set type
-                    dataLines = line.Split("|")
-                    dataLines(1) = dataLines(1).ToLower
-                    dataLines(1) = dataLines(1).Trim
-                    If dataLines(1).Contains(webService) Then
+                    fields = line.Split("|")
+                    fields(1) = fields(1).ToLower
+                    fields(1) = fields(1).Trim
+                    If fields(1).Contains(webService) Then
                         ' found the correct web service
                         foundWebService = True
                         ' if no data sets after header line of contents (last two characters are header info)
@@ -202,19 +202,19 @@ Public Class Form1
                         While iterator < WikiBoundaries.Length And Not line.Contains("DATATYPE")
                             ' get line data
                             line = WikiBoundaries(iterator)
-                            dataLines = line.Split("|")
+                            fields = line.Split("|")
 
                             ' Check that this line doesn't contain a tile name.
-                            If dataLines.Length = 5 And Not line.Contains("TILE") Then
+                            If fields.Length = 5 And Not line.Contains("TILE") Then
                                 ' get center point of data
                                 ' if data is number, continue
-                                nsCenter = dataLines(1)
-                                ewCenter = dataLines(2)
+                                nsCenter = fields(1)
+                                ewCenter = fields(2)
 
                                 ' get half width of tile
-                                ewDifference = dataLines(3)
+                                ewDifference = fields(3)
                                 ' get half height of tile
-                                nsDifference = dataLines(4)
+                                nsDifference = fields(4)
 
                                 ' is coordinate data is in bounds of our viewing window
                                 If IsInBox(ewCenter - ewDifference, ewCenter + ewDifference, nsCenter - nsDifference, nsCenter + nsDifference, _
@@ -228,7 +228,7 @@ Public Class Form1
 
                                     ' download file to fileName
                                     ' get configuration data line URL
-                                    Dim url2 As String = dataLines(0)
+                                    Dim url2 As String = fields(0)
                                     Dim foundURL As Integer = url2.IndexOf("http://")
                                     If foundURL = -1 Then
                                         ' http protocol not included
