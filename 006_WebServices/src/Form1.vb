@@ -228,23 +228,23 @@ Public Class Form1
 
                                     ' download file to fileName
                                     ' get configuration data line URL
-                                    Dim url2 As String = fields(0)
-                                    Dim foundURL As Integer = url2.IndexOf("http://")
+                                    Dim tileUrl As String = fields(0)
+                                    Dim foundURL As Integer = tileUrl.IndexOf("http://")
                                     If foundURL = -1 Then
                                         ' http protocol not included
-                                        foundURL = url2.IndexOf("file://")
+                                        foundURL = tileUrl.IndexOf("file://")
                                     End If
 
                                     If foundURL <> -1 Then
-                                        url2 = url2.Substring(foundURL)
+                                        tileUrl = tileUrl.Substring(foundURL)
 
                                         ' remove all
-                                        Dim foundSpace As Integer = url2.IndexOf(" ")
+                                        Dim foundSpace As Integer = tileUrl.IndexOf(" ")
 
                                         ' if found
                                         If foundSpace <> -1 Then
                                             ' get only URL
-                                            url2 = url2.Substring(0, foundSpace)
+                                            tileUrl = tileUrl.Substring(0, foundSpace)
                                         End If
 
                                         ' The first file keeps fileName; later ones get " (n)"
@@ -270,7 +270,7 @@ Public Class Form1
 
                                         Dim webClient As New WebClient()
                                         Try
-                                            webClient.DownloadFile(url2, outputFile)
+                                            webClient.DownloadFile(tileUrl, outputFile)
                                             ' increment file count
                                             count += 1
                                             dataWasDownloaded = True
@@ -281,7 +281,7 @@ Public Class Form1
                                             ' Mono hands an abort on as a WebException: Cancel shows no message.
                                             If TypeOf ex Is WebException And (Thread.CurrentThread.ThreadState And ThreadState.AbortRequested) = 0 Then
                                                 Dim webClientMessage As String = "Unable to download file " + _
-                                                   url2 + " to " + outputFile + ". Please check your internet connection. If the problem persists, please contact technical support."
+                                                   tileUrl + " to " + outputFile + ". Please check your internet connection. If the problem persists, please contact technical support."
                                                 webClientMessage += "  More information: " + ex.ToString()
                                                 MessageBox.Show(webClientMessage, _
                                                    webClientTitle)
