@@ -72,7 +72,7 @@ Public Class Form1
         ' read from file
         If wsArgument = "-launch" Then
             Dim webService As String
-            Dim url As String
+            Dim catalogSource As String
             Dim north As String
             Dim south As String
             Dim east As String
@@ -83,7 +83,7 @@ Public Class Form1
 
             ' The parameter file must list, one per line: catalog source, service name, output
             ' file, north, south, east, west, error file.
-            url = reader.ReadLine
+            catalogSource = reader.ReadLine
             webService = reader.ReadLine
             fileName = reader.ReadLine
             north = reader.ReadLine
@@ -100,7 +100,7 @@ Public Class Form1
             webService = webService.ToLower()
 
             ' get dataset and data set name
-            GetAndSaveDataFromWiki(north, south, east, west, fileName, webService, url, errFile)
+            GetAndSaveDataFromWiki(north, south, east, west, fileName, webService, catalogSource, errFile)
         ElseIf wsArgument = "-ncdc" Then
             Dim jsonFile As String
             jsonFile = reader.ReadLine
@@ -123,14 +123,14 @@ Public Class Form1
     Private Sub GetAndSaveDataFromWiki(ByVal north As String, ByVal south As String, _
                                        ByVal east As String, ByVal west As String, _
                                        ByVal fileName As String, ByVal webService As String, _
-                                       ByVal url As String, ByVal errFile As String)
+                                       ByVal catalogSource As String, ByVal errFile As String)
         Try
             ' set server
             Dim WikiBoundaries() As String
 
             ' Any value containing "http" fetches the catalog address of the settings, and the value
             ' itself is ignored. Any other value is read as a local catalog file.
-            If url.Contains("http") Then
+            If catalogSource.Contains("http") Then
                 Dim quadXMLSite As String = My.Settings.WebServiceCatalog
                 Dim request As WebRequest = WebRequest.Create(quadXMLSite)
                 Dim response As HttpWebResponse = request.GetResponse()
@@ -145,7 +145,7 @@ Public Class Form1
                 response.Close()
             Else
                 ' read from file instead
-                WikiBoundaries = System.IO.File.ReadAllLines(url)
+                WikiBoundaries = System.IO.File.ReadAllLines(catalogSource)
             End If
 
             Invoke(m_setProgress, "Please wait while your data is being downloaded...")
