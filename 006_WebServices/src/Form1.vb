@@ -126,7 +126,7 @@ Public Class Form1
                                        ByVal catalogSource As String, ByVal errFile As String)
         Try
             ' set server
-            Dim WikiBoundaries() As String
+            Dim catalogLines() As String
 
             ' Any value containing "http" fetches the catalog address of the settings, and the value
             ' itself is ignored. Any other value is read as a local catalog file.
@@ -138,14 +138,14 @@ Public Class Form1
                 Dim reader As StreamReader = New StreamReader(stream)
                 Dim quadXMLData As String = reader.ReadToEnd()
                 ' parse data by line
-                WikiBoundaries = quadXMLData.Split(New String() {vbCrLf}, StringSplitOptions.None)
+                catalogLines = quadXMLData.Split(New String() {vbCrLf}, StringSplitOptions.None)
 
                 reader.Close()
                 stream.Close()
                 response.Close()
             Else
                 ' read from file instead
-                WikiBoundaries = System.IO.File.ReadAllLines(catalogSource)
+                catalogLines = System.IO.File.ReadAllLines(catalogSource)
             End If
 
             Invoke(m_setProgress, "Please wait while your data is being downloaded...")
@@ -155,10 +155,10 @@ Public Class Form1
             Dim foundWebService As Boolean = False ' assume webservice data is not available until we find it
 
             ' iterate through each position in lines array
-            For iterator As Long = 0 To WikiBoundaries.Length - 1
+            For iterator As Long = 0 To catalogLines.Length - 1
 
                 ' get line of web service's response  
-                Dim line As String = WikiBoundaries(iterator)
+                Dim line As String = catalogLines(iterator)
 
                 If line.Contains("DATATYPE") Then
 
@@ -170,13 +170,13 @@ Public Class Form1
                         ' found the correct web service
                         foundWebService = True
                         ' if no data sets after header line of contents (last two characters are header info)
-                        If iterator + 3 >= WikiBoundaries.Length Then
+                        If iterator + 3 >= catalogLines.Length Then
                             Exit For
                         End If
 
                         ' check the next line for boundary
                         iterator += 1
-                        line = WikiBoundaries(iterator)
+                        line = catalogLines(iterator)
 
                         Dim count As Integer = 1 ' set data number iterator to 1
 
@@ -185,11 +185,11 @@ Public Class Form1
 
                         ' go to next line
                         iterator += 1
-                        line = WikiBoundaries(iterator)
+                        line = catalogLines(iterator)
 
                         ' go to next line
                         iterator += 1
-                        line = WikiBoundaries(iterator)
+                        line = catalogLines(iterator)
 
                         ' go to data name
                         iterator += 1
@@ -199,9 +199,9 @@ Public Class Form1
                         Dim ewCenter, nsCenter As Double
 
                         ' loop until next data set has been obtained
-                        While iterator < WikiBoundaries.Length And Not line.Contains("DATATYPE")
+                        While iterator < catalogLines.Length And Not line.Contains("DATATYPE")
                             ' get line data
-                            line = WikiBoundaries(iterator)
+                            line = catalogLines(iterator)
                             fields = line.Split("|")
 
                             ' Check that this line doesn't contain a tile name.
