@@ -131,8 +131,7 @@ Public Class Form1
             ' Any value containing "http" fetches the catalog address of the settings, and the value
             ' itself is ignored. Any other value is read as a local catalog file.
             If catalogSource.Contains("http") Then
-                Dim quadXMLSite As String = My.Settings.WebServiceCatalog
-                Dim request As WebRequest = WebRequest.Create(quadXMLSite)
+                Dim request As WebRequest = WebRequest.Create(My.Settings.WebServiceCatalog)
                 Dim response As HttpWebResponse = request.GetResponse()
                 Dim stream As Stream = response.GetResponseStream()
                 Dim reader As StreamReader = New StreamReader(stream)
