@@ -135,9 +135,9 @@ Public Class Form1
                 Dim response As HttpWebResponse = request.GetResponse()
                 Dim stream As Stream = response.GetResponseStream()
                 Dim reader As StreamReader = New StreamReader(stream)
-                Dim quadXMLData As String = reader.ReadToEnd()
+                Dim catalogText As String = reader.ReadToEnd()
                 ' parse data by line
-                catalogLines = quadXMLData.Split(New String() {vbCrLf}, StringSplitOptions.None)
+                catalogLines = catalogText.Split(New String() {vbCrLf}, StringSplitOptions.None)
 
                 reader.Close()
                 stream.Close()
