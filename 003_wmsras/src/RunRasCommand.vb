@@ -16,7 +16,6 @@ Module RunRasCommand
     Private myTimer As New System.Windows.Forms.Timer()
 
     Sub Main()
-        Dim curr_char As Short
         Dim next_files As Short
         Dim numflows As Short
         Dim rscnt, i, num_xs, rivcnt, xscnt, xsloop As Integer
@@ -36,9 +35,8 @@ Module RunRasCommand
         Dim flowarr(), dataarr() As Single
         lg_file_string = Command()
         lg_file_string = Trim(lg_file_string)
-        curr_char = CShort(Len(lg_file_string))
         ' An empty command line ends the program before any controller is created.
-        If curr_char = 0 Then Exit Sub
+        If Len(lg_file_string) = 0 Then Exit Sub
         GetHecRasObject()
         ' This runs after the controller is created but before the Nothing check, so other wmsras
         ' processes, which may be held open by the keep-alive loop, are killed even when no
