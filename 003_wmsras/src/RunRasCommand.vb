@@ -27,7 +27,7 @@ Module RunRasCommand
         Dim rivlist(), reachlist(), xslist() As String
         Dim flow_boundary_file As String
         Dim flow_mann_file, project_name, lg_file_string As String
-        Dim runnumber, rsname As String
+        Dim runswitch, rsname As String
         Dim plan_to_set, startrs, tstyle, descr As String
         Dim flowchange, rvchn As String
         Dim lfptr, fileptr, bcptr As Short
@@ -47,10 +47,10 @@ Module RunRasCommand
         ' The first three characters are the switch and the rest is the file or project path, for
         ' example "-LF C:\x.txt" gives "-lf" and "C:\x.txt". The switch is lowercased so case does
         ' not matter.
-        runnumber = Mid(lg_file_string, 1, 3)
+        runswitch = Mid(lg_file_string, 1, 3)
         lg_file_string = Mid(lg_file_string, 4)
         lg_file_string = Trim(lg_file_string)
-        runnumber = LCase(runnumber)
+        runswitch = LCase(runswitch)
         project_name = "" : plan_to_set = ""
         flow_boundary_file = "" : startrs = ""
         rvchn = "" : rsname = ""
@@ -64,7 +64,7 @@ Module RunRasCommand
         ReDim reachlist(1) : ReDim rivlist(1)
         ReDim xslist(1) : ReDim flowarr(1)
         ReDim dataarr(1)
-        Select Case runnumber
+        Select Case runswitch
 
             Case "-lp"
                 OpenHecRasProject(lg_file_string)          'open RAS
@@ -391,7 +391,7 @@ Module RunRasCommand
         ' Only -wo, -sf and -sm end as soon as their work is done. For every other switch, when
         ' IsRas40 is set, a message loop keeps this process alive while the hydraulics program
         ' stays open, and the timer below ends that loop.
-        If (runnumber <> "-wo") And (runnumber <> "-sf") And (runnumber <> "-sm") Then
+        If (runswitch <> "-wo") And (runswitch <> "-sf") And (runswitch <> "-sm") Then
             If IsRas40 = True Then
                 AddHandler myTimer.Tick, AddressOf TimerEventProcessor
 
