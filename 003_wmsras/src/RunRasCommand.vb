@@ -18,7 +18,7 @@ Module RunRasCommand
     Sub Main()
         Dim next_files As Short
         Dim numflows As Short
-        Dim rscnt, i, num_xs, rivcnt, xscnt, xsloop As Integer
+        Dim rscnt, i, num_xs, rivcnt, numreaches, rchloop As Integer
         Dim pfcnt, pinfo_vars, xsinfovars, prnum, nvalue As Integer
         Dim numcomputed As Short
         Dim varlist, xsinfo, riverinfo, profileinfo As Object
@@ -209,16 +209,16 @@ Module RunRasCommand
                 HecRas.Output_GetProfiles(pfcnt, profileinfo)
                 WriteLine(lfptr, "xsecs")
                 For rivcnt = 1 To rscnt
-                    HecRas.Output_GetReaches(rivcnt, xscnt, reachinfo)
-                    For xsloop = 1 To xscnt
+                    HecRas.Output_GetReaches(rivcnt, numreaches, reachinfo)
+                    For rchloop = 1 To numreaches
                         ' Profile 1 and variable 1 are used only to get the cross-section names of
                         ' each reach, which are written as the list the later values follow.
-                        HecRas.Output_ReachOutput(rivcnt, xsloop, 1, 1, num_xs, xstypes, xsdata, datainfo)
-                        WriteLine(lfptr, "newreach", VB6.Format(num_xs), riverinfo(rivcnt), reachinfo(xsloop))
+                        HecRas.Output_ReachOutput(rivcnt, rchloop, 1, 1, num_xs, xstypes, xsdata, datainfo)
+                        WriteLine(lfptr, "newreach", VB6.Format(num_xs), riverinfo(rivcnt), reachinfo(rchloop))
                         For i = 1 To num_xs
                             WriteLine(lfptr, xstypes(i))
                         Next i
-                    Next xsloop
+                    Next rchloop
 
                 Next rivcnt
                 For xsinfovars = 1 To pinfo_vars
@@ -230,16 +230,16 @@ Module RunRasCommand
                             WriteLine(lfptr, "newvar", varlist(xsinfovars), profileinfo(prnum))
                             numcomputed = 0
                             For rivcnt = 1 To rscnt
-                                HecRas.Output_GetReaches(rivcnt, xscnt, reachinfo)
-                                For xsloop = 1 To xscnt
-                                    HecRas.Output_ReachOutput(rivcnt, xsloop, prnum, xsinfovars, num_xs, xstypes, xsdata, datainfo)
+                                HecRas.Output_GetReaches(rivcnt, numreaches, reachinfo)
+                                For rchloop = 1 To numreaches
+                                    HecRas.Output_ReachOutput(rivcnt, rchloop, prnum, xsinfovars, num_xs, xstypes, xsdata, datainfo)
                                     For i = 1 To num_xs
                                         ' Each value is written with three decimals, for example
                                         ' 123.4567 is written as 123.457.
                                         WriteLine(lfptr, VB6.Format(datainfo(i), "0.000"))
                                     Next i
                                     numcomputed = CShort(numcomputed + num_xs)
-                                Next xsloop
+                                Next rchloop
                             Next rivcnt
                         Next prnum
                     End If
@@ -265,14 +265,14 @@ Module RunRasCommand
                 WriteLine(lfptr, "xsecinfo")
                 For rivcnt = 1 To rscnt
                     WriteLine(lfptr, "newriver", varlist(rivcnt))
-                    HecRas.Output_GetReaches(rivcnt, xscnt, riverinfo)
-                    For xsloop = 1 To xscnt
-                        WriteLine(lfptr, "newreach", riverinfo(xsloop))
-                        HecRas.Output_ReachOutput(rivcnt, xsloop, 1, 1, num_xs, reachinfo, profileinfo, datainfo)
+                    HecRas.Output_GetReaches(rivcnt, numreaches, riverinfo)
+                    For rchloop = 1 To numreaches
+                        WriteLine(lfptr, "newreach", riverinfo(rchloop))
+                        HecRas.Output_ReachOutput(rivcnt, rchloop, 1, 1, num_xs, reachinfo, profileinfo, datainfo)
                         For xsinfovars = 1 To num_xs
                             WriteLine(lfptr, "newxs", reachinfo(xsinfovars))
                         Next xsinfovars
-                    Next xsloop
+                    Next rchloop
                 Next rivcnt
                 FileClose(lfptr)
             Case "-sf"
