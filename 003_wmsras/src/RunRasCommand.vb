@@ -18,7 +18,7 @@ Module RunRasCommand
     Sub Main()
         Dim next_files As Short
         Dim numflows As Short
-        Dim rscnt, i, num_xs, rivcnt, numreaches, rchloop As Integer
+        Dim numrivers, i, num_xs, rivcnt, numreaches, rchloop As Integer
         Dim pfcnt, pinfo_vars, xsinfovars, prnum, nvalue As Integer
         Dim numcomputed As Short
         Dim varlist, xsinfo, riverinfo, profileinfo As Object
@@ -205,10 +205,10 @@ Module RunRasCommand
                 HecRas.Output_Variables(pinfo_vars, varlist, xsinfo)   'Read variable list
                 ' At most the first 20 output variables are searched for W.S. Elev.
                 If (pinfo_vars > 20) Then pinfo_vars = 20
-                HecRas.Output_GetRivers(rscnt, riverinfo)
+                HecRas.Output_GetRivers(numrivers, riverinfo)
                 HecRas.Output_GetProfiles(pfcnt, profileinfo)
                 WriteLine(lfptr, "xsecs")
-                For rivcnt = 1 To rscnt
+                For rivcnt = 1 To numrivers
                     HecRas.Output_GetReaches(rivcnt, numreaches, reachinfo)
                     For rchloop = 1 To numreaches
                         ' Profile 1 and variable 1 are used only to get the cross-section names of
@@ -229,7 +229,7 @@ Module RunRasCommand
                         For prnum = 1 To pfcnt
                             WriteLine(lfptr, "newvar", varlist(xsinfovars), profileinfo(prnum))
                             numcomputed = 0
-                            For rivcnt = 1 To rscnt
+                            For rivcnt = 1 To numrivers
                                 HecRas.Output_GetReaches(rivcnt, numreaches, reachinfo)
                                 For rchloop = 1 To numreaches
                                     HecRas.Output_ReachOutput(rivcnt, rchloop, prnum, xsinfovars, num_xs, xstypes, xsdata, datainfo)
@@ -261,9 +261,9 @@ Module RunRasCommand
                 reachinfo = xslist.Clone()
                 profileinfo = flowarr.Clone()
                 datainfo = dataarr.Clone()
-                HecRas.Output_GetRivers(rscnt, varlist)
+                HecRas.Output_GetRivers(numrivers, varlist)
                 WriteLine(lfptr, "xsecinfo")
-                For rivcnt = 1 To rscnt
+                For rivcnt = 1 To numrivers
                     WriteLine(lfptr, "newriver", varlist(rivcnt))
                     HecRas.Output_GetReaches(rivcnt, numreaches, riverinfo)
                     For rchloop = 1 To numreaches
