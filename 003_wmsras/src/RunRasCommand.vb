@@ -16,7 +16,7 @@ Module RunRasCommand
     Private myTimer As New System.Windows.Forms.Timer()
 
     Sub Main()
-        Dim next_files As Short
+        Dim numbcs As Short
         Dim numflows As Short
         Dim numrivers, i, num_xs, rivcnt, numreaches, rchloop As Integer
         Dim pfcnt, pinfo_vars, xsinfovars, prnum, nvalue As Integer
@@ -155,8 +155,8 @@ Module RunRasCommand
                 FileOpen(lfptr, flow_boundary_file, OpenMode.Input)
                 Input(lfptr, project_name)
                 Input(lfptr, plan_to_set)
-                Input(lfptr, next_files)
-                For bcptr = 1 To next_files
+                Input(lfptr, numbcs)
+                For bcptr = 1 To numbcs
                     Input(lfptr, rsname)
                     Input(lfptr, descr)
                     Input(lfptr, tstyle)
