@@ -22,7 +22,7 @@ Module RunRasCommand
         Dim pfcnt, pinfo_vars, xsinfovars, prnum, nvalue As Integer
         Dim numcomputed As Short
         Dim varlist, xsinfo, riverinfo, profileinfo As Object
-        Dim reachinfo, xstypes, xsdata, datainfo As Object
+        Dim reachinfo, xsnames, xsdata, datainfo As Object
         Dim varnamelist(), xsinfolist(), proflist() As String
         Dim rivlist(), reachlist(), xslist() As String
         Dim flow_boundary_file As String
@@ -198,7 +198,7 @@ Module RunRasCommand
                 riverinfo = rivlist.Clone()
                 profileinfo = proflist.Clone()
                 reachinfo = reachlist.Clone()
-                xstypes = xslist.Clone()
+                xsnames = xslist.Clone()
                 xsdata = flowarr.Clone()
                 datainfo = dataarr.Clone()
 
@@ -213,10 +213,10 @@ Module RunRasCommand
                     For rchloop = 1 To numreaches
                         ' Profile 1 and variable 1 are used only to get the cross-section names of
                         ' each reach, which are written as the list the later values follow.
-                        HecRas.Output_ReachOutput(rivcnt, rchloop, 1, 1, num_xs, xstypes, xsdata, datainfo)
+                        HecRas.Output_ReachOutput(rivcnt, rchloop, 1, 1, num_xs, xsnames, xsdata, datainfo)
                         WriteLine(lfptr, "newreach", VB6.Format(num_xs), riverinfo(rivcnt), reachinfo(rchloop))
                         For i = 1 To num_xs
-                            WriteLine(lfptr, xstypes(i))
+                            WriteLine(lfptr, xsnames(i))
                         Next i
                     Next rchloop
 
@@ -232,7 +232,7 @@ Module RunRasCommand
                             For rivcnt = 1 To numrivers
                                 HecRas.Output_GetReaches(rivcnt, numreaches, reachinfo)
                                 For rchloop = 1 To numreaches
-                                    HecRas.Output_ReachOutput(rivcnt, rchloop, prnum, xsinfovars, num_xs, xstypes, xsdata, datainfo)
+                                    HecRas.Output_ReachOutput(rivcnt, rchloop, prnum, xsinfovars, num_xs, xsnames, xsdata, datainfo)
                                     For i = 1 To num_xs
                                         ' Each value is written with three decimals, for example
                                         ' 123.4567 is written as 123.457.
