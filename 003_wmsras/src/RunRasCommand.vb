@@ -256,21 +256,21 @@ Module RunRasCommand
                 ReDim rivlist(1) : ReDim reachlist(1)
                 ReDim xslist(1) : ReDim flowarr(1)
                 ReDim dataarr(1)
-                varlist = rivlist.Clone()
-                riverinfo = reachlist.Clone()
-                reachinfo = xslist.Clone()
-                profileinfo = flowarr.Clone()
+                riverinfo = rivlist.Clone()
+                reachinfo = reachlist.Clone()
+                xsnames = xslist.Clone()
+                xsdata = flowarr.Clone()
                 datainfo = dataarr.Clone()
-                HecRas.Output_GetRivers(numrivers, varlist)
+                HecRas.Output_GetRivers(numrivers, riverinfo)
                 WriteLine(lfptr, "xsecinfo")
                 For rivcnt = 1 To numrivers
-                    WriteLine(lfptr, "newriver", varlist(rivcnt))
-                    HecRas.Output_GetReaches(rivcnt, numreaches, riverinfo)
+                    WriteLine(lfptr, "newriver", riverinfo(rivcnt))
+                    HecRas.Output_GetReaches(rivcnt, numreaches, reachinfo)
                     For rchloop = 1 To numreaches
-                        WriteLine(lfptr, "newreach", riverinfo(rchloop))
-                        HecRas.Output_ReachOutput(rivcnt, rchloop, 1, 1, num_xs, reachinfo, profileinfo, datainfo)
+                        WriteLine(lfptr, "newreach", reachinfo(rchloop))
+                        HecRas.Output_ReachOutput(rivcnt, rchloop, 1, 1, num_xs, xsnames, xsdata, datainfo)
                         For xsinfovars = 1 To num_xs
-                            WriteLine(lfptr, "newxs", reachinfo(xsinfovars))
+                            WriteLine(lfptr, "newxs", xsnames(xsinfovars))
                         Next xsinfovars
                     Next rchloop
                 Next rivcnt
