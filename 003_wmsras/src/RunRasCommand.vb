@@ -21,9 +21,9 @@ Module RunRasCommand
         Dim numrivers, i, num_xs, rivcnt, numreaches, rchloop As Integer
         Dim pfcnt, pinfo_vars, xsinfovars, prnum, nvalue As Integer
         Dim numcomputed As Short
-        Dim varlist, xsinfo, riverinfo, profileinfo As Object
+        Dim varlist, vardescs, riverinfo, profileinfo As Object
         Dim reachinfo, xsnames, xsdata, datainfo As Object
-        Dim varnamelist(), xsinfolist(), proflist() As String
+        Dim varnamelist(), vardesclist(), proflist() As String
         Dim rivlist(), reachlist(), xslist() As String
         Dim flow_boundary_file As String
         Dim flow_mann_file, project_name, lg_file_string As String
@@ -58,7 +58,7 @@ Module RunRasCommand
         flowchange = ""
         ' These are one-element placeholders. Their clones are passed to the controller output
         ' calls, which fill the Object variables.
-        ReDim xsinfolist(1)
+        ReDim vardesclist(1)
         flow_mann_file = ""
         ReDim proflist(1) : ReDim varnamelist(1)
         ReDim reachlist(1) : ReDim rivlist(1)
@@ -194,7 +194,7 @@ Module RunRasCommand
                 lfptr = FreeFile()
                 FileOpen(lfptr, plan_to_set, OpenMode.Output)
                 varlist = varnamelist.Clone()
-                xsinfo = xsinfolist.Clone()
+                vardescs = vardesclist.Clone()
                 riverinfo = rivlist.Clone()
                 profileinfo = proflist.Clone()
                 reachinfo = reachlist.Clone()
@@ -202,7 +202,7 @@ Module RunRasCommand
                 xsdata = flowarr.Clone()
                 datainfo = dataarr.Clone()
 
-                HecRas.Output_Variables(pinfo_vars, varlist, xsinfo)   'Read variable list
+                HecRas.Output_Variables(pinfo_vars, varlist, vardescs)   'Read variable list
                 ' At most the first 20 output variables are searched for W.S. Elev.
                 If (pinfo_vars > 20) Then pinfo_vars = 20
                 HecRas.Output_GetRivers(numrivers, riverinfo)
