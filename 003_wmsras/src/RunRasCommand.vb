@@ -12,7 +12,7 @@ Module RunRasCommand
     ''' <summary>
     ''' This is True when one of the first five class names in GetHecRasObject was created.
     ''' </summary>
-    Private IsRas40 As Boolean
+    Private IsRas40OrLater As Boolean
     Private myTimer As New System.Windows.Forms.Timer()
 
     Sub Main()
@@ -389,10 +389,10 @@ Module RunRasCommand
         End Select
 
         ' Only -wo, -sf and -sm end as soon as their work is done. For every other switch, when
-        ' IsRas40 is set, a message loop keeps this process alive while the hydraulics program
+        ' IsRas40OrLater is set, a message loop keeps this process alive while the hydraulics program
         ' stays open, and the timer below ends that loop.
         If (runswitch <> "-wo") And (runswitch <> "-sf") And (runswitch <> "-sm") Then
-            If IsRas40 = True Then
+            If IsRas40OrLater = True Then
                 AddHandler myTimer.Tick, AddressOf TimerEventProcessor
 
                 ' Sets the timer interval to 1 second.
@@ -430,36 +430,36 @@ Module RunRasCommand
     '
     '*****************************************************************************
     Private Sub GetHecRasObject()
-        IsRas40 = False
+        IsRas40OrLater = False
 
         ' Class names are tried in this order and the first one that creates stops the search. The
-        ' first five set IsRas40, which selects Project_Open, Compute_CurrentPlan and the
+        ' first five set IsRas40OrLater, which selects Project_Open, Compute_CurrentPlan and the
         ' keep-alive loop. The last three use ProjectName and RunSteady or RunUnSteady instead.
         Dim RasClassName As String = "RAS503.HECRASController"
         If SetRasObject(RasClassName) = True Then
-            IsRas40 = True
+            IsRas40OrLater = True
             Exit Sub
         End If
         RasClassName = "RAS501.HECRASController"
         If SetRasObject(RasClassName) = True Then
-            IsRas40 = True
+            IsRas40OrLater = True
             Exit Sub
         End If
         RasClassName = "RAS41.HECRASController"
         If SetRasObject(RasClassName) = True Then
-            IsRas40 = True
+            IsRas40OrLater = True
             Exit Sub
         End If
 
         RasClassName = "RAS400.HECRASController"
         If SetRasObject(RasClassName) = True Then
-            IsRas40 = True
+            IsRas40OrLater = True
             Exit Sub
         End If
 
         RasClassName = "RAS40.HECRASController"
         If SetRasObject(RasClassName) = True Then
-            IsRas40 = True
+            IsRas40OrLater = True
             Exit Sub
         End If
 
@@ -509,7 +509,7 @@ proc_exit:
     '*****************************************************************************
     Private Function OpenHecRasProject(ByRef prjFileName As String) As Boolean
         ' This always returns True, and open errors from the controller are not caught here.
-        If IsRas40 = True Then
+        If IsRas40OrLater = True Then
             HecRas.Project_Open(prjFileName)
         Else
             HecRas.ProjectName = prjFileName
@@ -525,7 +525,7 @@ proc_exit:
     Private Function ComputeHecRasProject(ByRef runSteady As Boolean, ByRef showComputationWindow As Boolean) As Boolean
         Dim myresult As Boolean = True
 
-        If IsRas40 = True Then
+        If IsRas40OrLater = True Then
             HecRas.ShowRas()
             If showComputationWindow Then
                 HecRas.Compute_ShowComputationWindow()
