@@ -109,7 +109,7 @@ Module RunRasCommand
                             ' Flows are stored from index 1 to numflows, and index 0 is never
                             ' filled. This array is one element larger than the one in -ef and
                             ' -sf.
-                            ReDim flowtoset(CInt(numflows + 1))
+                            ReDim flowtoset(numflows + 1)
                             For i = 1 To numflows
                                 Input(lfptr, flowtoset(i))     'Input flow value
                             Next i
@@ -135,7 +135,7 @@ Module RunRasCommand
                             Input(lfptr, tstyle)         'Input river type
                             Input(lfptr, descr)           'Input profile name
                             Input(lfptr, numflows)        'Input number of flows
-                            ReDim flowtoset(CInt(numflows))
+                            ReDim flowtoset(numflows)
                             For i = 1 To numflows
                                 Input(lfptr, flowtoset(i))     'Input flow value
                             Next i
@@ -238,7 +238,7 @@ Module RunRasCommand
                                         ' 123.4567 is written as 123.457.
                                         WriteLine(lfptr, VB6.Format(datainfo(i), "0.000"))
                                     Next i
-                                    numcomputed = CShort(numcomputed + num_xs)
+                                    numcomputed = numcomputed + num_xs
                                 Next rchloop
                             Next rivcnt
                         Next prnum
@@ -287,7 +287,7 @@ Module RunRasCommand
                 FileOpen(lfptr, flow_boundary_file, OpenMode.Input)
                 ' FreeFile is called only after the first FileOpen, so the two files open at once
                 ' get different numbers.
-                fileptr = CShort(FreeFile())
+                fileptr = FreeFile()
                 FileOpen(fileptr, flow_mann_file, OpenMode.Input)
                 Do Until EOF(lfptr)
                     Input(lfptr, flowchange)             'No more unsteady
@@ -297,7 +297,7 @@ Module RunRasCommand
                             Input(lfptr, tstyle)         'Input river type
                             Input(lfptr, descr)           'Input profile name
                             Input(lfptr, numflows)        'Input number of flows
-                            ReDim flowtoset(CInt(numflows))
+                            ReDim flowtoset(numflows)
                             For i = 1 To numflows
                                 Input(lfptr, flowtoset(i))     'Input flow value
                             Next i
@@ -339,7 +339,7 @@ Module RunRasCommand
                 flow_mann_file = lg_file_string + ".man"
                 project_name = lg_file_string + ".prj"
                 OpenHecRasProject(project_name)
-                fileptr = CShort(FreeFile())
+                fileptr = FreeFile()
                 FileOpen(fileptr, flow_mann_file, OpenMode.Input)
                 Do Until EOF(fileptr)
                     Input(fileptr, rvchn)             'No more manning's n
