@@ -413,7 +413,7 @@ Module RunRasCommand
         ' object ends the message loop.
         myTimer.Stop()
         Try
-            If HecRas Is Nothing = True Then
+            If HecRas Is Nothing Then
                 System.Windows.Forms.Application.Exit()
             Else
                 HecRas.GetRasVersion()
