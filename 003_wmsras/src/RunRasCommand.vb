@@ -43,7 +43,6 @@ Module RunRasCommand
         ' controller could be made.
         KillExistingWmsRasProcesses()
         If HecRas Is Nothing Then Exit Sub
-        Dim ShowRas As Boolean = False
         ' The first three characters are the switch and the rest is the file or project path, for
         ' example "-LF C:\x.txt" gives "-lf" and "C:\x.txt". The switch is lowercased so case does
         ' not matter.
