@@ -959,33 +959,33 @@ ErrHandler:
 
     Public Sub DSSWritePairedData(ByRef Path As String, ByRef nValues As Integer, ByRef nCurves As Integer, ByRef Values() As Single, ByRef DataUnits As String, ByRef DataType As String, ByRef DataUnits2 As String, ByRef DataType2 As String, ByRef STAT As Integer, ByRef msg As String)
 
-        Dim IOFSET As Integer
-        Dim ILOC As String
-        Dim ILEN As Integer
+        Dim IPLAN As Integer
+        Dim CLABEL As String
+        Dim IHORIZ As Integer
 
-        Dim PathUnit As New VB6.FixedLengthString(8)
-        Dim Path2Unit As New VB6.FixedLengthString(8)
-        Dim PathType As New VB6.FixedLengthString(8)
-        Dim PathType2 As New VB6.FixedLengthString(8)
-        Dim IUPPER As Integer = 0
-        Dim IPACK As Integer = 0
-        Dim ISVFLG As Integer = 0
-
-
-        IOFSET = 0
-        ILOC = ""
+        Dim CUnits1 As New VB6.FixedLengthString(8)
+        Dim CUnits2 As New VB6.FixedLengthString(8)
+        Dim CType1 As New VB6.FixedLengthString(8)
+        Dim CType2 As New VB6.FixedLengthString(8)
+        Dim ILABEL As Integer = 0
+        Dim IHEADU As Integer = 0
+        Dim NHEADU As Integer = 0
 
 
-        PathUnit.Value = DataUnits
-        Path2Unit.Value = DataUnits2
+        IPLAN = 0
+        CLABEL = ""
 
-        PathType.Value = DataType
-        PathType2.Value = DataType2
+
+        CUnits1.Value = DataUnits
+        CUnits2.Value = DataUnits2
+
+        CType1.Value = DataType
+        CType2.Value = DataType2
 
         ' Paired values start at Values(0), unlike time series, which start at index 1. The
         ' remaining arguments, in ZSPD order, are 0 for the horizontal flag, an empty label of
         ' length 0, and 0 for the label flag, header, header count and plan.
-        Call ZSPD(IFLTAB(1), Path, Len(Path), nValues, nCurves, ILEN, PathUnit.Value, Len(PathUnit.Value), PathType.Value, Len(PathType.Value), Path2Unit.Value, Len(Path2Unit.Value), PathType2.Value, Len(PathType2.Value), Values(0), ILOC, Len(ILOC), IUPPER, IPACK, ISVFLG, IOFSET, STAT)
+        Call ZSPD(IFLTAB(1), Path, Len(Path), nValues, nCurves, IHORIZ, CUnits1.Value, Len(CUnits1.Value), CType1.Value, Len(CType1.Value), CUnits2.Value, Len(CUnits2.Value), CType2.Value, Len(CType2.Value), Values(0), CLABEL, Len(CLABEL), ILABEL, IHEADU, NHEADU, IPLAN, STAT)
 
 
         Select Case STAT
