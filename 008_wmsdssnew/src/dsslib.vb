@@ -445,7 +445,7 @@ Module dsslib
     ''' </summary>
     Public Function DSSReadTimeSeries(ByRef Pathname As String, ByRef StartDate As String, ByRef StartTime As String, ByRef nValues As Integer, ByRef Values() As Single, ByRef DataUnits As String, ByRef DataType As String, ByRef ErrMsg As String) As Boolean
 
-        Dim lngMestako As Integer
+        Dim lngIOFSET As Integer
         Dim lngISTAT As Integer
         Dim strError As String
 
@@ -460,7 +460,7 @@ Module dsslib
 
         Else
             ReDim Values(nValues)
-            ZRRTS(IFLTAB(1), Pathname, Len(Pathname), StartDate, Len(StartDate), StartTime, Len(StartTime), nValues, Values(1), DataUnits, Len(DataUnits), DataType, Len(DataType), lngMestako, lngISTAT)
+            ZRRTS(IFLTAB(1), Pathname, Len(Pathname), StartDate, Len(StartDate), StartTime, Len(StartTime), nValues, Values(1), DataUnits, Len(DataUnits), DataType, Len(DataType), lngIOFSET, lngISTAT)
 
             ErrMsg = ""
             Select Case lngISTAT
@@ -908,16 +908,16 @@ ErrHandler:
 
     Public Sub DSSWriteTimeSeries(ByRef Path As String, ByRef StartDate As String, ByRef StartTime As String, ByRef nValues As Integer, ByRef Values() As Single, ByRef DataUnits As String, ByRef DataType As String, ByRef ISTAT As Integer, ByRef msg As String)
 
-        Dim IOFSET As Integer
+        Dim IPLAN As Integer
         Dim CUnits As New VB6.FixedLengthString(8)
         Dim [CType] As New VB6.FixedLengthString(8)
 
         CUnits.Value = DataUnits
         [CType].Value = DataType
 
-        ' Values(1) is the first value sent, matching the 1-based array built in Main. IOFSET sits
-        ' in the IPLAN position and is 0. Units and type are padded or cut to 8 characters.
-        Call ZSRTS(IFLTAB(1), Path, Len(Path), StartDate, Len(StartDate), StartTime, Len(StartTime), nValues, Values(1), CUnits.Value, Len(CUnits.Value), [CType].Value, Len([CType].Value), IOFSET, ISTAT)
+        ' Values(1) is the first value sent, matching the 1-based array built in Main. IPLAN is
+        ' 0. Units and type are padded or cut to 8 characters.
+        Call ZSRTS(IFLTAB(1), Path, Len(Path), StartDate, Len(StartDate), StartTime, Len(StartTime), nValues, Values(1), CUnits.Value, Len(CUnits.Value), [CType].Value, Len([CType].Value), IPLAN, ISTAT)
 
         Select Case ISTAT
             Case 0
