@@ -869,7 +869,7 @@ ErrHandler:
     ''' series starting at the given date and time.
     ''' </summary>
     Public Sub SaveTimeSeriesData(ByRef strDSSPathpartA As String, ByRef strDSSPathpartB As String, ByRef strDSSPathpartC As String, ByRef strDSSPathpartD As String, ByRef strDSSPathpartE As String, ByRef strDSSPathpartF As String, ByRef strStartDate As String, ByRef strStartTime As String, ByRef strDataUnits As String, ByRef strDataType As String, ByRef lngNumOfValues As Integer, ByRef sglNewValues() As Single)
-        Dim FORREC As Integer
+        Dim lngISTAT As Integer
         Dim ErrMsg As String
         Dim sFirstValueDate As String
         Dim sFirstValueTime As String
@@ -896,12 +896,12 @@ ErrHandler:
         If ts24 = True Then sFirstValueDate = SubtractDay(sFirstValueDate)
         KVALS.Value = sFirstValueDate
 
-        DSSWriteTimeSeries(strPathname.Value, KVALS.Value, ITIME.Value, lngNumOfValues, sglNewValues, strDataUnits, strDataType, FORREC, ErrMsg)
+        DSSWriteTimeSeries(strPathname.Value, KVALS.Value, ITIME.Value, lngNumOfValues, sglNewValues, strDataUnits, strDataType, lngISTAT, ErrMsg)
 
 
         ' Any nonzero status shows ErrMsg. Statuses DSSWriteTimeSeries does not list leave ErrMsg
         ' empty.
-        If FORREC <> 0 Then
+        If lngISTAT <> 0 Then
             MsgBox(ErrMsg)
         End If
     End Sub
@@ -946,13 +946,13 @@ ErrHandler:
     ''' A nonzero status shows the message.
     ''' </summary>
     Public Sub SavePairedData(ByRef strDSSPathpartA As String, ByRef strDSSPathpartB As String, ByRef strDSSPathpartC As String, ByRef strDSSPathpartD As String, ByRef strDSSPathpartE As String, ByRef strDSSPathpartF As String, ByRef lngNumOfValues As Integer, ByRef lngNumOfCurves As Integer, ByRef strDataUnits As String, ByRef strDataType As String, ByRef strDataUnits2 As String, ByRef strDataType2 As String, ByRef sglNewValues() As Single)
-        Dim FORREC As Integer
+        Dim lngISTAT As Integer
         Dim ErrMsg As String
         Dim strPathname As New VB6.FixedLengthString(80)
 
         strPathname.Value = "/" & strDSSPathpartA & "/" & strDSSPathpartB & "/" & strDSSPathpartC & "/" & strDSSPathpartD & "/" & strDSSPathpartE & "/" & strDSSPathpartF & "/"
-        DSSWritePairedData(strPathname.Value, lngNumOfValues, lngNumOfCurves, sglNewValues, strDataUnits, strDataType, strDataUnits2, strDataType2, FORREC, ErrMsg)
-        If FORREC <> 0 Then
+        DSSWritePairedData(strPathname.Value, lngNumOfValues, lngNumOfCurves, sglNewValues, strDataUnits, strDataType, strDataUnits2, strDataType2, lngISTAT, ErrMsg)
+        If lngISTAT <> 0 Then
             MsgBox(ErrMsg)
         End If
     End Sub
