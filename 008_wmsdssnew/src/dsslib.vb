@@ -301,8 +301,8 @@ Module dsslib
         Dim strPathLine As String
         ' The fixed-length buffers pad the pathname to 80 characters, the date to 20 and the time
         ' to 4 before they reach ZRRTS.
-        Dim Kvals As New VB6.FixedLengthString(80)
-        Dim CLat As New VB6.FixedLengthString(20)
+        Dim CPath As New VB6.FixedLengthString(80)
+        Dim CStartDate As New VB6.FixedLengthString(20)
         Dim Ctime As New VB6.FixedLengthString(4)
         Dim DataUnits As New VB6.FixedLengthString(8)
         Dim DataType As New VB6.FixedLengthString(8)
@@ -341,14 +341,14 @@ Module dsslib
         ReDim sngValues(intTimeValues)
 
         'Get values for each time
-        Kvals.Value = strPathName
-        CLat.Value = strStartDate
+        CPath.Value = strPathName
+        CStartDate.Value = strStartDate
         Ctime.Value = "0000"
 
         ' The start date goes to heclib as given, so it must already be in a form ZRRTS accepts.
         ' The 0000 start matches the 00:00 of dtValuesDates(1), which keeps values and timestamps
         ' aligned by index.
-        flgErr = DSSReadTimeSeries(Kvals.Value, CLat.Value, Ctime.Value, intTimeValues, sngValues, DataUnits.Value, DataType.Value, ErrMsg)
+        flgErr = DSSReadTimeSeries(CPath.Value, CStartDate.Value, Ctime.Value, intTimeValues, sngValues, DataUnits.Value, DataType.Value, ErrMsg)
 
 
         ' A return of True covers statuses 0 to 3, so partial data with missing values still
@@ -875,18 +875,18 @@ ErrHandler:
         Dim sFirstValueTime As String
         Dim ts24 As Boolean
         Dim strPathname As New VB6.FixedLengthString(80)
-        Dim KVALS As New VB6.FixedLengthString(20)
-        Dim ITIME As New VB6.FixedLengthString(4)
+        Dim CStartDate As New VB6.FixedLengthString(20)
+        Dim CStartTime As New VB6.FixedLengthString(4)
 
         ' The 80-character fixed-length string pads the pathname with spaces and cuts anything
         ' past 80, the same limit PathIsValid checks.
         strPathname.Value = "/" & strDSSPathpartA & "/" & strDSSPathpartB & "/" & strDSSPathpartC & "/" & strDSSPathpartD & "/" & strDSSPathpartE & "/" & strDSSPathpartF & "/"
 
-        ' The start time is converted on its own, and its DSS time is kept in ITIME before the
+        ' The start time is converted on its own, and its DSS time is kept in CStartTime before the
         ' date call on the next line overwrites sFirstValueTime. Midnight comes back as "2400"
         ' with ts24 True.
         ts24 = DateTimetoDSS(strStartTime, sFirstValueDate, sFirstValueTime)
-        ITIME.Value = sFirstValueTime
+        CStartTime.Value = sFirstValueTime
 
         DateTimetoDSS(strStartDate, sFirstValueDate, sFirstValueTime)
 
@@ -894,9 +894,9 @@ ErrHandler:
         ' stored as 05JUN2000 at 2400. The flag comes only from the time string; the return value
         ' of the date call is ignored.
         If ts24 = True Then sFirstValueDate = SubtractDay(sFirstValueDate)
-        KVALS.Value = sFirstValueDate
+        CStartDate.Value = sFirstValueDate
 
-        DSSWriteTimeSeries(strPathname.Value, KVALS.Value, ITIME.Value, lngNumOfValues, sglNewValues, strDataUnits, strDataType, lngISTAT, ErrMsg)
+        DSSWriteTimeSeries(strPathname.Value, CStartDate.Value, CStartTime.Value, lngNumOfValues, sglNewValues, strDataUnits, strDataType, lngISTAT, ErrMsg)
 
 
         ' Any nonzero status shows ErrMsg. Statuses DSSWriteTimeSeries does not list leave ErrMsg
