@@ -50,7 +50,7 @@ Module dsslib
         Dim intCMDLen As Short
         Dim intFileNum As Short
         Dim strDSSFilename As String
-        Dim Text2 As String
+        Dim strOption As String
         Dim g_ErrMsg As String
 
 
@@ -73,6 +73,7 @@ Module dsslib
         Dim strPathnamePartF As String
 
         Dim strCmdFilename As String
+        Dim strTmpFilename As String
         Dim lngNumOfValues As Integer
         Dim lngNumOfCurves As Integer
 
@@ -91,14 +92,14 @@ Module dsslib
 
             ' The option ends at the first space and the file path follows it, so "-load c:\in.txt"
             ' splits into "-load" and "c:\in.txt", as "-loadts c:\in.txt" does into "-loadts".
-            Text2 = Mid(g_Cmd, 1, InStr(g_Cmd & " ", " ")) 'command-line option
-            g_Cmd = Mid(g_Cmd, Len(Text2) + 1)
+            strOption = Mid(g_Cmd, 1, InStr(g_Cmd & " ", " ")) 'command-line option
+            g_Cmd = Mid(g_Cmd, Len(strOption) + 1)
 
             g_Cmd = Trim(g_Cmd)
-            Text2 = Trim(Text2)
-            Text2 = LCase(Text2)
+            strOption = Trim(strOption)
+            strOption = LCase(strOption)
 
-            Select Case Text2
+            Select Case strOption
 
                 '-------------------------------- Get pathnames--------
                 Case "-load"
@@ -113,9 +114,9 @@ Module dsslib
 
                     ' Results go to the command file's path with ".tmp" appended. The file is
                     ' created even when the DSS file fails to open, and is then left empty.
-                    Text2 = g_Cmd & ".tmp"
+                    strTmpFilename = g_Cmd & ".tmp"
                     intFileNum = FreeFile()
-                    FileOpen(intFileNum, Text2, OpenMode.Output)
+                    FileOpen(intFileNum, strTmpFilename, OpenMode.Output)
 
                     ' The catalog must exist before WritePathnames reads it, and both steps need
                     ' the DSS file open.
@@ -144,9 +145,9 @@ Module dsslib
 
                     FileClose(intFileNum)
 
-                    Text2 = g_Cmd & ".tmp"
+                    strTmpFilename = g_Cmd & ".tmp"
                     intFileNum = FreeFile()
-                    FileOpen(intFileNum, Text2, OpenMode.Output)
+                    FileOpen(intFileNum, strTmpFilename, OpenMode.Output)
 
                     If DSSOpenfile(strDSSFilename, g_ErrMsg) Then
                         LoadPathnameData(intFileNum, strPathname, strStartDate, strFinishDate)
@@ -1198,7 +1199,7 @@ ErrHandler:
     Public Sub PathnamesInCat(ByRef Filename As String, ByRef nPath As Integer, ByRef Pathname() As String)
         'Returns the number of Paths and the  Pathnames in a catalog file.
 
-        Dim Text2 As String
+        Dim strLine As String
         Dim intFileNum As Short
         Dim i As Integer
         Dim phase As String
@@ -1215,21 +1216,21 @@ ErrHandler:
         ' The first ten lines of the catalog are header text and are skipped. A catalog with fewer
         ' lines raises on LineInput and is reported as a bad catalog file.
         For i = 1 To 10 'Skip expected leading lines in catalog file
-            Text2 = LineInput(intFileNum)
+            strLine = LineInput(intFileNum)
         Next
 
         '-------------------------------------- Read filename and save -------------------
 
         ReDim Pathname(1)
         Do While Not EOF(intFileNum)
-            Text2 = LineInput(intFileNum)
+            strLine = LineInput(intFileNum)
 
             ' The pathname column is located by where its leading slash sits: column 19 for a
             ' short entry and column 57 for a long one. Everything from that slash onward is kept
             ' as the pathname.
-            If Mid(Text2, 19, 1) = "/" Then 'Short catalog entry
+            If Mid(strLine, 19, 1) = "/" Then 'Short catalog entry
                 intPartDelim = 18
-            ElseIf Mid(Text2, 57, 1) = "/" Then 'long catalog entry
+            ElseIf Mid(strLine, 57, 1) = "/" Then 'long catalog entry
                 intPartDelim = 56
             Else 'Someone changed the catalog file
                 phase = "File"
@@ -1241,7 +1242,7 @@ ErrHandler:
             ' Pathname(0) stays empty.
             nPath = nPath + 1
             ReDim Preserve Pathname(nPath)
-            Pathname(nPath) = Right(Text2, Len(Text2) - intPartDelim)
+            Pathname(nPath) = Right(strLine, Len(strLine) - intPartDelim)
         Loop
         FileClose(intFileNum)
         Exit Sub
