@@ -390,7 +390,7 @@ Module dsslib
         'name (not used here)
         Dim lngAbbrev As Integer '-1 = return only "A" part of pathname and E & F parts.  Not used here
         Dim lngInUnit As Integer '=1 :number of input units, only one option at this time
-        Dim lniNumRecs As Integer 'number of records in catalog
+        Dim lngNumRecs As Integer 'number of records in catalog
 
         ' ZOPNCA opens the catalog file on unit 12 before ZCAT writes to that unit.
         Call OpenCatFile(strDSSFilename)
@@ -405,7 +405,7 @@ Module dsslib
         lngCreateCCat = 0
         lngInUnit = 0
 
-        ZCAT(IFLTAB(1), lngCatUnit, lngOpenCatUnit, lngInUnit, strCinstr.Value, Len(strCinstr.Value), lngAbbrev, lngSortCat, lngValidCCat, lniNumRecs)
+        ZCAT(IFLTAB(1), lngCatUnit, lngOpenCatUnit, lngInUnit, strCinstr.Value, Len(strCinstr.Value), lngAbbrev, lngSortCat, lngValidCCat, lngNumRecs)
 
         ' Unit 12 is closed here so the catalog is complete before WritePathnames reads it by
         ' name; DSSCloseFile closes only unit 10.
@@ -1017,7 +1017,7 @@ ErrHandler:
     ''' </summary>
     Public Sub GetJulValues(ByRef dtStart As Date, ByRef dtEnd As Date, ByRef DSSInterval As String, ByRef nJulVal As Integer, ByRef JulVal() As Double)
 
-        Dim INT As Integer
+        Dim i As Integer
         Dim Interval As String
         Dim n As Double
 
@@ -1033,14 +1033,14 @@ ErrHandler:
             ' JulVal(0) is one step before the start so that the first pass of the loop lands
             ' exactly on dtStart in JulVal(1).
             JulVal(0) = DateAdd(Interval, -n, dtStart).ToOADate
-            For INT = 1 To nJulVal
+            For i = 1 To nJulVal
                 ' Each step is added to the previous value, not to dtStart, so a monthly series
                 ' starting 31 Jan 2000 goes to 29 Feb 2000 and then stays on the 29th. The next
                 ' line rounds each value through text to whole seconds, dropping drift from
                 ' repeated OLE date additions.
-                JulVal(INT) = DateAdd(Interval, n, Date.FromOADate(JulVal(INT - 1))).ToOADate
+                JulVal(i) = DateAdd(Interval, n, Date.FromOADate(JulVal(i - 1))).ToOADate
                 'usually remove seconds
-                JulVal(INT) = CDate(VB6.Format(JulVal(INT), "dd/mmm/yyyy hh:nn:ss")).ToOADate
+                JulVal(i) = CDate(VB6.Format(JulVal(i), "dd/mmm/yyyy hh:nn:ss")).ToOADate
             Next
         End If
     End Sub
