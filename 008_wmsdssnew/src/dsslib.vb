@@ -1656,17 +1656,17 @@ ErrHandler:
         Dim sDay As String
         Dim sMonth As String
         Dim sYear As String
+        Dim sHour As String
+        Dim sMinute As String
         Dim s2400 As Boolean = False
 
-        ' sDay and sMonth first carry the zero-padded hour and minute, then are reused for the
-        ' date parts.
-        sDay = CStr(Hour(CDate(sDateTime)))
-        If Len(sDay) < 2 Then sDay = "0" & sDay
+        sHour = CStr(Hour(CDate(sDateTime)))
+        If Len(sHour) < 2 Then sHour = "0" & sHour
 
-        sMonth = CStr(Minute(CDate(sDateTime)))
-        If Len(sMonth) < 2 Then sMonth = "0" & sMonth
+        sMinute = CStr(Minute(CDate(sDateTime)))
+        If Len(sMinute) < 2 Then sMinute = "0" & sMinute
 
-        sDSSTime = sDay & sMonth
+        sDSSTime = sHour & sMinute
 
         ' Midnight becomes "2400" and the function returns True, but sDSSDate keeps the same
         ' calendar date. SaveTimeSeriesData moves it back a day with SubtractDay.
