@@ -1691,13 +1691,13 @@ ErrHandler:
     Public Function SubtractDay(ByRef strDSSDate As String) As String
 
         Dim jdate As Date
-        Dim rc As String
+        Dim strMsg As String
         Dim strTime As String = "1200"
 
         ' The time is fixed at 1200 and only the date is used. The status is not checked, so an
         ' unreadable date leaves jdate at OLE day 0. The caller's strDSSDate is replaced as well
         ' as returned: "05JUN2000" gives "04JUN2000".
-        ConvDSSDateTimeToJulian(strDSSDate, strTime, jdate, rc)
+        ConvDSSDateTimeToJulian(strDSSDate, strTime, jdate, strMsg)
 
         ' Subtract one day
         strDSSDate = VB6.Format(DateAdd(DateInterval.Day, -1, jdate), "ddMMMyyyy")
@@ -1798,7 +1798,7 @@ ErrHandler:
         Dim s_Day As String
         Dim s_Mon As String
         Dim s_Year As String
-        Dim c_Day As String
+        Dim s_Char As String
 
         IsDSSDate = False
 
@@ -1809,8 +1809,8 @@ ErrHandler:
             Exit Function
         End If
         For v_Char = 1 To Len(sDate)
-            c_Day = Mid(sDate, CInt(v_Char), 1)
-            If c_Day = "." Or c_Day = "/" Or c_Day = " " Or c_Day = "-" Then
+            s_Char = Mid(sDate, CInt(v_Char), 1)
+            If s_Char = "." Or s_Char = "/" Or s_Char = " " Or s_Char = "-" Then
                 Exit Function
             End If
         Next v_Char
