@@ -47,7 +47,6 @@ Module dsslib
     Public Sub Main()
 
         Dim g_Cmd As String
-        Dim intCMDLen As Short
         Dim intFileNum As Short
         Dim strDSSFilename As String
         Dim strOption As String
@@ -84,11 +83,10 @@ Module dsslib
         ' Get command line arguments
         g_Cmd = Command()
         g_Cmd = Trim(g_Cmd)
-        intCMDLen = Len(g_Cmd)
 
 
         ' An empty command line does nothing and writes no output file.
-        If intCMDLen <> 0 Then '----------------------Exit if no data
+        If Len(g_Cmd) <> 0 Then '----------------------Exit if no data
 
             ' The option ends at the first space and the file path follows it, so "-load c:\in.txt"
             ' splits into "-load" and "c:\in.txt", as "-loadts c:\in.txt" does into "-loadts".
@@ -1777,7 +1775,7 @@ ErrHandler:
             If IsNumeric(s_Hour) And IsNumeric(s_Min) Then
                 If CShort(s_Hour) = CDbl(s_Hour) And CShort(s_Min) = CDbl(s_Min) Then
                     For v_Char = 1 To 4
-                        If Mid(sTime, CInt(v_Char), 1) = "." Then
+                        If Mid(sTime, v_Char, 1) = "." Then
                             Exit Function
                         End If
                     Next v_Char
@@ -1809,7 +1807,7 @@ ErrHandler:
             Exit Function
         End If
         For v_Char = 1 To Len(sDate)
-            s_Char = Mid(sDate, CInt(v_Char), 1)
+            s_Char = Mid(sDate, v_Char, 1)
             If s_Char = "." Or s_Char = "/" Or s_Char = " " Or s_Char = "-" Then
                 Exit Function
             End If
