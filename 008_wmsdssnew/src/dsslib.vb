@@ -297,7 +297,6 @@ Module dsslib
         Dim sngValues() As Single
         Dim strDSSDate As String
         Dim strDSSTime As String
-        Dim strPathLine As String
         ' The fixed-length buffers pad the pathname to 80 characters, the date to 20 and the time
         ' to 4 before they reach ZRRTS.
         Dim CPath As New VB6.FixedLengthString(80)
@@ -366,8 +365,7 @@ Module dsslib
                 Call ConvJulianToWMSDateTime(dtDataDate, strDSSDate, strDSSTime)
                 strDSSTime = TimeWithColon(strDSSTime)
 
-                strPathLine = Trim(strDSSDate) & " " & strDSSTime
-                WriteLine(intFileNum, "/" & strPathLine & "/" & sngValues(intRowCounter) & "/")
+                WriteLine(intFileNum, "/" & Trim(strDSSDate) & " " & strDSSTime & "/" & sngValues(intRowCounter) & "/")
             End If
         Next intRowCounter
     End Sub
@@ -1052,7 +1050,6 @@ ErrHandler:
 
         Dim lngPeriod As Integer
         Dim lngBackSlash As Integer
-        Dim strLookChar As String
 
         PathandFileName = Trim(PathandFileName)
         ' A three-character input is taken as an extension alone, with the default folder and
@@ -1072,8 +1069,7 @@ ErrHandler:
             Exten = Right(PathandFileName, Len(PathandFileName) - lngPeriod)
         ElseIf Len(PathandFileName) <> 0 Then
             Path = DefPath
-            strLookChar = "."
-            lngPeriod = InstrLast(PathandFileName, strLookChar)
+            lngPeriod = InstrLast(PathandFileName, ".")
             If lngPeriod <> 0 Then
                 File = Left(PathandFileName, lngPeriod)
                 Exten = Right(PathandFileName, Len(PathandFileName) - lngPeriod)
@@ -1825,8 +1821,7 @@ ErrHandler:
         If CShort(s_Day) > 31 Then
             Exit Function
         End If
-        Dim datestring As String = s_Day & " " & s_Mon & " " & s_Year
-        If Microsoft.VisualBasic.IsDate(datestring) Then
+        If Microsoft.VisualBasic.IsDate(s_Day & " " & s_Mon & " " & s_Year) Then
             IsDSSDate = True
         Else
             Exit Function
