@@ -310,9 +310,7 @@ Module dsslib
         'Converts date data to DSS date, 4 digits
 
         Dim strStartTime As String
-        Dim strFinishTime As String
         Dim strEpart As String
-        Dim StartJulian As String
         ' Both the start and the finish are taken at 00:00, so the window ends at midnight at the
         ' start of the finish date.
         strStartTime = "0000"
@@ -444,7 +442,6 @@ Module dsslib
 
         Dim lngIOFSET As Integer
         Dim lngISTAT As Integer
-        Dim strError As String
 
         ' These are eight-character buffers for the units and type from ZRRTS; their lengths are
         ' passed with them.
@@ -510,7 +507,6 @@ Module dsslib
     Public Function ConvDSSDateTimeToJulian(ByRef strDate As String, ByRef strTime As String, ByRef dt As Date, ByRef msg As String) As Boolean
 
         On Error GoTo ErrHandler
-        Dim old As Short
         Dim ascCode As Integer
         Dim i As Integer
         Dim new_date As String
@@ -518,7 +514,6 @@ Module dsslib
         Dim lngDayChange As Integer
 
         Dim ld As String
-        Dim ll As String
         Dim lt As String
 
         ld = Trim(strDate)
@@ -770,14 +765,11 @@ ErrHandler:
     ''' </summary>
     Public Function DSSOpenfile(ByRef Filename As String, ByRef msg As String) As Boolean
 
-        Dim ld As Short
-        Dim lu As Short
         Dim lname As String
         Dim lext As String
         Dim lpath As String
         Dim msgFilename As String
         Dim lngISTAT As Integer
-        Dim lngFT As Integer
 
         ' A read-only message file is refused here, before any directory change, so this path
         ' needs no restore.
@@ -842,7 +834,6 @@ ErrHandler:
     ''' </summary>
     Public Sub DSSCloseFile()
 
-        Dim lngOut As Integer
         Dim lngISTAT As Integer
 
         Call ZCLOSE(IFLTAB(1))
@@ -1088,7 +1079,6 @@ ErrHandler:
 
     Public Function InstrLast(ByRef strng As String, ByRef LookForChar As String) As Integer
         Dim i As Integer
-        Dim ascCode As Integer
         For i = Len(strng) To 1 Step -1
             If Mid(strng, i, 1) = LookForChar Then
                 InstrLast = i
@@ -1550,7 +1540,6 @@ ErrHandler:
                 Dim day As Short
                 Dim year As Short
                 Dim yearAdjust As Short
-                Dim monthAdjust As Short
                 Dim month2 As Short
 
                 ' Months are added by splitting the step count into whole years and leftover
