@@ -596,7 +596,7 @@ ErrHand:
     Public Sub TestAllEquations(Optional ByRef PathName As String = "")
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
         Dim DumString As String
-        Dim Rural As Boolean
+        Dim DoMax As Boolean
 
         If Len(PathName) > 0 Then
             ' A trailing backslash is added so the file name can be appended directly. An empty
@@ -614,26 +614,25 @@ ErrHand:
                 Dim StateErrs As String = ""
                 Dim aRegion As nssRegion
                 System.Windows.Forms.Application.DoEvents()
-                ' Rural is passed as doMax, so False gives the "_Min" pass and True gives the
-                ' "_Max" pass.
-                Rural = False
+                ' False gives the "_Min" pass and True gives the "_Max" pass.
+                DoMax = False
                 For Each aRegion In .State.Regions
                     If Not aRegion.ROI Then
-                        AddRegionScenario(Project, aRegion, lastRural, Rural, StateErrs)
+                        AddRegionScenario(Project, aRegion, lastRural, DoMax, StateErrs)
                     End If
                 Next
                 ' NationalUrban comes after the state regions so that lastRural already holds the
                 ' last non-low-flow rural scenario of this pass.
                 aRegion = .NationalUrban
-                AddRegionScenario(Project, aRegion, lastRural, Rural, StateErrs)
-                Rural = True
+                AddRegionScenario(Project, aRegion, lastRural, DoMax, StateErrs)
+                DoMax = True
                 For Each aRegion In .State.Regions
                     If Not aRegion.ROI Then
-                        AddRegionScenario(Project, aRegion, lastRural, Rural, StateErrs)
+                        AddRegionScenario(Project, aRegion, lastRural, DoMax, StateErrs)
                     End If
                 Next
                 aRegion = .NationalUrban
-                AddRegionScenario(Project, aRegion, lastRural, Rural, StateErrs)
+                AddRegionScenario(Project, aRegion, lastRural, DoMax, StateErrs)
                 DumString = PathName & "NSStest_" & .State.Abbrev & ".txt"
                 SaveFileString(DumString, .Report & StateErrs)
                 .Clear()
