@@ -247,8 +247,8 @@ Friend Class frmNSS
 
     Private Sub cmdWeight_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdWeight.Click
         Dim scen As nssScenario
-        Dim scen2 As Object
-        Dim Name2 As String
+        Dim OtherScen As Object
+        Dim WeightedName As String
         Dim i As Integer
         Dim AlreadyUsed As Boolean
 
@@ -271,21 +271,21 @@ Friend Class frmNSS
                     ' (weighted 3)" and so on, until no rural scenario has that exact name.
                     Do
                         If i > 1 Then
-                            Name2 = scen.Name & " (weighted " & i & ")"
+                            WeightedName = scen.Name & " (weighted " & i & ")"
                         Else
-                            Name2 = scen.Name & " (weighted)"
+                            WeightedName = scen.Name & " (weighted)"
                         End If
 
                         AlreadyUsed = False
-                        For Each scen2 In Project.RuralScenarios
-                            If scen2.Name = Name2 Then
+                        For Each OtherScen In Project.RuralScenarios
+                            If OtherScen.Name = WeightedName Then
                                 AlreadyUsed = True
                                 Exit For
                             End If
                         Next
                         i = i + 1
                     Loop While AlreadyUsed
-                    scen.Name = Name2
+                    scen.Name = WeightedName
                     ' The key is the lower-cased name, matching AddRegionScenario.
                     Project.RuralScenarios.Add(LCase(scen.Name), scen)
                     scen.EditWeight()
