@@ -595,7 +595,6 @@ ErrHand:
     ''' </summary>
     Public Sub TestAllEquations(Optional ByRef PathName As String = "")
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
-        Dim DumString As String
         Dim DoMax As Boolean
 
         If Len(PathName) > 0 Then
@@ -633,8 +632,7 @@ ErrHand:
                 Next
                 aRegion = .NationalUrban
                 AddRegionScenario(Project, aRegion, lastRural, DoMax, StateErrs)
-                DumString = PathName & "NSStest_" & .State.Abbrev & ".txt"
-                SaveFileString(DumString, .Report & StateErrs)
+                SaveFileString(PathName & "NSStest_" & .State.Abbrev & ".txt", .Report & StateErrs)
                 .Clear()
             Next
         End With
