@@ -254,7 +254,7 @@ Friend Class frmNSS
 
         ' Only the selected rural scenario is weighted; the urban selection is not consulted.
         If Project.CurrentRuralScenario >= 0 Then
-            scen = CType(Project.RuralScenarios(Project.CurrentRuralScenario), nssScenario)
+            scen = Project.RuralScenarios(Project.CurrentRuralScenario)
             If scen.LowFlow Then
                 MsgBox("Weighting not available for Low Flow scenarios.", MsgBoxStyle.Information, "NSS Weight")
             Else
@@ -607,7 +607,7 @@ ErrHand:
             For StateIndex As Integer = 0 To cboState.Items.Count - 1
                 .Clear()
                 Clear()
-                .State = CType(Project.DB.States(StateIndex), nssState)
+                .State = Project.DB.States(StateIndex)
                 cboState.SelectedIndex = StateIndex
                 Dim lastRural As nssScenario = Nothing
                 Dim StateErrs As String = ""
@@ -793,7 +793,7 @@ ErrHand:
         Dim i As Integer
 
         ' Entries are saved under the keys "1" to Count-1.
-        For i = CInt(mnuRecent.Count()) - 1 To 1 Step -1
+        For i = mnuRecent.Count() - 1 To 1 Step -1
             SaveSetting(appName, SectionRecentFiles, CStr(i), CStr(mnuRecent.Item(i).Tag))
         Next i
         ' Keys from Count on, left from a longer list, are emptied.
