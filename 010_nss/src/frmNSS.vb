@@ -260,7 +260,7 @@ Friend Class frmNSS
             Else
                 ' A WeightType above 0 means the scenario is already weighted, so its weights are
                 ' edited in place. Otherwise a weighted copy is added beside the original.
-                If scen.Weight.WeightType > 0 Then
+                If scen.Weight.WeightType > WeightTypes.None Then
                     scen.EditWeight()
                 Else
                     'Copy scenario and edit weights
