@@ -395,7 +395,7 @@ ErrHandl:
                 chkBox.CheckState = CheckState.Checked
                 chkBox.Enabled = True
                 txtBox.Enabled = True
-                txtBox.DataType = CType(2, atcControls.atcText.ATCoDataType)
+                txtBox.DataType = atcControls.atcText.ATCoDataType.RealNumber
             End If
 
             Me.Controls.Add(chkBox)
@@ -435,7 +435,7 @@ ErrHandl:
                 chkBox.CheckState = CheckState.Checked
                 chkBox.Enabled = True
                 txtBox.Enabled = True
-                txtBox.DataType = CType(2, atcControls.atcText.ATCoDataType)
+                txtBox.DataType = atcControls.atcText.ATCoDataType.RealNumber
             End If
 
             Me.Controls.Add(chkBox)
