@@ -47,8 +47,8 @@ Friend Class frmHyd
     Private Sub CalcHyd(ByRef useGraph As Boolean)
         ' Static 45-entry arrays, indexed 0 to 44 by every loop below; they keep their values
         ' between calls.
-        Static hydro_time(44) As Double
-        Static actual_hydro(44) As Double
+        Static hydro_time(HYDRO_SIZE - 1) As Double
+        Static actual_hydro(HYDRO_SIZE - 1) As Double
         ' Starts far below any discharge so the first value replaces it; it then holds the peak
         ' over all curves for the shared Y scale.
         Dim maxcfs As Double = -100000.0#
@@ -167,7 +167,7 @@ Friend Class frmHyd
                         Numerator = 0.25
 
                         'time steps, calculate for each scenario since lag could be different
-                        For i = 0 To 44
+                        For i = 0 To HYDRO_SIZE - 1
                             ' 45 steps from 0.25*lag to 2.45*lag in 0.05*lag increments; a 2-hour
                             ' lag gives 0.5, 0.6, ... 4.9 hours.
                             hydro_time(i) = Numerator * LagTime
@@ -178,7 +178,7 @@ Friend Class frmHyd
                     lLagTime = LagTime
 
                     errno = "For i = 0 To HYDRO_SIZE - 1"
-                    For i = 0 To 44
+                    For i = 0 To HYDRO_SIZE - 1
                         actual_hydro(i) = disch_ratio(i) * AddedPeaks
                         If actual_hydro(i) > maxcfs Then maxcfs = actual_hydro(i)
                         If hydro_time(i) > maxhrs Then maxhrs = hydro_time(i)
@@ -197,7 +197,7 @@ Friend Class frmHyd
                             .CellValue(0, col) = T
                             col = col + 1
                             .CellValue(0, col) = Scenario.Name
-                            For i = 1 To 45
+                            For i = 1 To HYDRO_SIZE
                                 .CellValue(i, col - 1) = DoubleToString(hydro_time(i - 1), 5)
                                 .CellValue(i, col) = DoubleToString(SignificantDigits(actual_hydro(i - 1), 3), 11)
                             Next
