@@ -55,17 +55,13 @@ Friend Class frmHyd
         ' The longest time over all curves, for the shared X scale.
         Dim maxhrs As Double = 0
         Dim i As Integer
-        Dim scen_use(3) As Integer
-        Dim totalparcnt As Double
         Dim x As Integer
         Dim errno As String
         Dim LagTime As Double
-        Dim Denominator As Double
         Dim Numerator As Double
         Dim Scenario As libStreamstatsDB.nssScenario
         Dim zgcHyd As ZedGraphControl
         Dim axis As Axis
-        Dim MaxY As Double
         Dim atcHyd As atcGraph.atcGraphForm
         Dim col As Integer
         Dim AddedPeaks As Double
@@ -96,7 +92,6 @@ Friend Class frmHyd
         ' text.
         Dim rInt As Double = CSng(cboInterval.Text)
         Dim lLagTime As Double = 0
-        Dim CFSPerInch As Double = 1000000
         Dim lCurve As LineItem = Nothing
         If useGraph Then
             errno = "Set agrform = New atcGraph"
