@@ -58,7 +58,7 @@ Friend Class frmHyd
         Dim x As Integer
         Dim errno As String
         Dim LagTime As Double
-        Dim Numerator As Double
+        Dim LagFraction As Double
         Dim Scenario As libStreamstatsDB.nssScenario
         Dim zgcHyd As ZedGraphControl
         Dim axis As Axis
@@ -159,14 +159,14 @@ Friend Class frmHyd
                     ' plotted scenario always builds them.
                     If LagTime <> lLagTime Then
                         errno = "calculating time values"
-                        Numerator = 0.25
+                        LagFraction = 0.25
 
                         'time steps, calculate for each scenario since lag could be different
                         For i = 0 To HYDRO_SIZE - 1
                             ' 45 steps from 0.25*lag to 2.45*lag in 0.05*lag increments; a 2-hour
                             ' lag gives 0.5, 0.6, ... 4.9 hours.
-                            hydro_time(i) = Numerator * LagTime
-                            Numerator = Numerator + 0.05
+                            hydro_time(i) = LagFraction * LagTime
+                            LagFraction = LagFraction + 0.05
                         Next
                     End If
 
