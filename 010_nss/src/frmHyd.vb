@@ -136,16 +136,16 @@ Friend Class frmHyd
 
                 Dim weightedDischarges() As Double
                 weightedDischarges = Scenario.WeightedDischarges(AllDepVars)
-                Dim i2 As Integer
-                i2 = 0
+                Dim KeyIndex As Integer
+                KeyIndex = 0
                 For Each key In AllDepVars.Keys
                     ' rInt went through CSng, so it carries single-precision error (2.33 becomes
                     ' about 2.3299999); the 0.001 tolerance still lets it match the interval key.
                     If Math.Abs(libStreamstatsDB.nssDepVar.GetNumericInterval(key) - rInt) < 0.001 Then
-                        AddedPeaks = weightedDischarges(i2)
+                        AddedPeaks = weightedDischarges(KeyIndex)
                         Exit For
                     End If
-                    i2 = i2 + 1
+                    KeyIndex = KeyIndex + 1
                 Next
 
                 ' Scenarios without the chosen interval are reported and skipped, so they add
