@@ -67,7 +67,7 @@ Friend Class frmHyd
         Dim AddedPeaks As Double
         Dim AllDepVars As atcCollection
         Dim key As String
-        Dim agdList As frmList
+        Dim ListForm As frmList
         Dim GraphPane As ZedGraph.GraphPane
 
         col = 0
@@ -105,10 +105,10 @@ Friend Class frmHyd
             axis.IsVisible = True
             axis.Scale.IsVisible = True
         Else
-            agdList = New frmList
-            agdList.agdList.Source = New atcControls.atcGridSource
+            ListForm = New frmList
+            ListForm.agdList.Source = New atcControls.atcGridSource
             ' Row 0 stays fixed as the header row that the column titles are written into.
-            agdList.agdList.Source.FixedRows = 1
+            ListForm.agdList.Source.FixedRows = 1
         End If
 
         'calculate times for each scenario once
@@ -186,7 +186,7 @@ Friend Class frmHyd
                         lCurve = GraphPane.AddCurve(Scenario.Name, hydro_time, actual_hydro, curveColor, SymbolType.None)
                         lCurve.Line.Width = 2
                     Else
-                        With agdList.agdList.Source
+                        With ListForm.agdList.Source
                             ' Each scenario takes two columns, time then discharge. Row 0 holds
                             ' headers, so row i shows array index i-1.
                             .CellValue(0, col) = T
@@ -240,16 +240,16 @@ Friend Class frmHyd
             atcHyd.Icon = Me.Icon
             atcHyd.Show()
         Else
-            agdList.agdList.SizeAllColumnsToContents(0, True)
-            agdList.lblListHeader.Text = yLbl
-            agdList.Text = "Hydrograph listing for " & cboInterval.Text & "-year interval"
-            agdList.Show()
+            ListForm.agdList.SizeAllColumnsToContents(0, True)
+            ListForm.lblListHeader.Text = yLbl
+            ListForm.Text = "Hydrograph listing for " & cboInterval.Text & "-year interval"
+            ListForm.Show()
         End If
         Exit Sub
 ErrHandler:
         ' The window this call made is not shown after an error, so it is released here.
         If atcHyd IsNot Nothing Then atcHyd.Dispose()
-        If agdList IsNot Nothing Then agdList.Dispose()
+        If ListForm IsNot Nothing Then ListForm.Dispose()
         MsgBox("Error Calculating Hydrograph" & vbCr & Err.Description & vbCr & errno, MsgBoxStyle.Critical, "NSS")
     End Sub
 
