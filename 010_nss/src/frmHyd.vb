@@ -223,11 +223,9 @@ Friend Class frmHyd
             Dim menuitems As Windows.Forms.Menu.MenuItemCollection = atcHyd.Menu.MenuItems
             Dim item As Windows.Forms.MenuItem
             Dim mi As Integer
-            Dim text As String
             ' Walk backwards so RemoveAt does not shift the items still to be visited.
             For mi = menuitems.Count - 1 To 0 Step -1
-                text = menuitems(mi).Text
-                Select Case text
+                Select Case menuitems(mi).Text
                     Case "Analysis"
                         menuitems.RemoveAt(mi)
                     Case "File"
