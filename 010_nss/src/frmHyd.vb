@@ -221,7 +221,6 @@ Friend Class frmHyd
             zgcHyd.Refresh()
             'for some reason the graph doesn't get the correct scaling until it is refresh outside of the intial call
             Dim menuitems As Windows.Forms.Menu.MenuItemCollection = atcHyd.Menu.MenuItems
-            Dim item As Windows.Forms.MenuItem
             Dim mi As Integer
             ' Walk backwards so RemoveAt does not shift the items still to be visited.
             For mi = menuitems.Count - 1 To 0 Step -1
