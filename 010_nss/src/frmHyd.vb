@@ -323,13 +323,13 @@ ErrHandl:
             atxBasinLength.ValueDouble = basin_length
         End If
 
-        Dim Urban As Boolean = False
+        Dim NationalUrban As Boolean = False
         For Each scen As libStreamstatsDB.nssScenario In Project.UrbanScenarios
             If scen.UserRegions(0).region.State.code = 0 Then 'NATIONAL
-                Urban = True
+                NationalUrban = True
             End If
         Next
-        If Urban Then
+        If NationalUrban Then
             chkBasLen.Enabled = True
         Else
             chkBasLen.CheckState = CheckState.Unchecked
