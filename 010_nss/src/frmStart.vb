@@ -12,9 +12,7 @@ Friend Class frmStart
                 End If
             End With
         Catch Excep As Exception
-            Dim Msg As String
-            Msg = "Error opening NSS Status File '" & cdlgOpen.FileName & "'" & vbCr & Excep.Message
-            MsgBox(Msg, MsgBoxStyle.Critical + MsgBoxStyle.OKOnly, "NSS")
+            MsgBox("Error opening NSS Status File '" & cdlgOpen.FileName & "'" & vbCr & Excep.Message, MsgBoxStyle.Critical + MsgBoxStyle.OKOnly, "NSS")
         End Try
     End Sub
 	
