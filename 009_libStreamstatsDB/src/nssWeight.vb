@@ -159,8 +159,7 @@ Public Class nssWeight
     Public Function WeightedEstimate(ByVal Interval As String, ByVal RegressionFlow As Double, ByVal RegressionYears As Double, _
                                      ByVal Area As Double, ByVal AreaExponent As Double, ByVal RegressionVariance As Double) As Double
         Dim lIntervalIndex As Integer
-        Dim lGagedYears As Double
-        Dim lRegressionYears As Double
+        Dim lRegressionVariance As Double
         Dim lRegressionWeight As Double
         Dim lGagedWeight As Double
         Dim lGagedVariance As Double
@@ -213,9 +212,8 @@ Public Class nssWeight
                                 WeightedEstimate = RegressionFlow
                             Else
                                 If RegressionVariance > 0.0 Then
-                                    ' These two locals hold variances here, not years.
-                                    lRegressionYears = RegressionVariance
-                                    lGagedYears = pGagedVariance(lIntervalIndex)
+                                    lRegressionVariance = RegressionVariance
+                                    lGagedVariance = pGagedVariance(lIntervalIndex)
                                     ' Each log is weighted by the other source's variance, so the
                                     ' lower-variance source counts more. Example: regression
                                     ' variance 0.02 at 1000, gaged 0.01 at 100 gives (0.04 +
@@ -226,7 +224,7 @@ Public Class nssWeight
                                     WeightedEstimate = 10 ^ WeightedEstimate
 
                                     ' Same example: 0.02*0.01/0.03 ≈ 0.00667.
-                                    lCombinedVariance = (lRegressionYears * lGagedYears) / (lRegressionYears + lGagedYears)
+                                    lCombinedVariance = (lRegressionVariance * lGagedVariance) / (lRegressionVariance + lGagedVariance)
                                     pVariance(lIntervalIndex) = lCombinedVariance
                                     ' Percent standard error from the combined variance; 0.00667
                                     ' gives about 19.0. Only this branch fills Variance and
