@@ -191,13 +191,13 @@ Public Class nssProject
 
             Dim xmlparse As New clsXMLelement
             Dim oXmlElement As clsXMLelement
-            Dim resulttype As Object
-            Dim results As Object
+            Dim element As Object
+            Dim subElement As Object
             Dim scen As nssScenario
             Dim aUserRegion As userRegion
-            Dim urbanname As String
-            Dim rs As Object
-            Dim rg As Object
+            Dim ruralname As String
+            Dim ruralScen As Object
+            Dim attrName As Object
 
             xmlparse.SetString(aXml)
 
@@ -235,9 +235,9 @@ Public Class nssProject
             ' missing attribute gives -1.
             pCurrentRuralScenario = xmlparse.fetch("currentrural", -1)
             pCurrentUrbanScenario = xmlparse.fetch("currenturban", -1)
-            For Each resulttype In xmlparse.subElements
-                If resulttype.tag = "nssscenario" Then
-                    oXmlElement = resulttype
+            For Each element In xmlparse.subElements
+                If element.tag = "nssscenario" Then
+                    oXmlElement = element
                     scen = New nssScenario
                     scen.Project = Me
                     scen.Name = oXmlElement.fetch("name", "Unnamed")
@@ -248,27 +248,27 @@ Public Class nssProject
                         ' Keyed by the lowercased name, and the same lowercase comparison is used
                         ' to find the linked rural scenario.
                         pUrbanScenarios.Add(LCase(scen.Name), scen)
-                        urbanname = oXmlElement.fetch("ruralname")
-                        If Len(urbanname) > 0 Then
+                        ruralname = oXmlElement.fetch("ruralname")
+                        If Len(ruralname) > 0 Then
                             ' Only rural scenarios read so far can match. If several match, the
                             ' last one wins.
-                            For Each rs In pRuralScenarios
-                                If LCase(rs.Name) = LCase(urbanname) Then
-                                    scen.RuralScenario = rs
+                            For Each ruralScen In pRuralScenarios
+                                If LCase(ruralScen.Name) = LCase(ruralname) Then
+                                    scen.RuralScenario = ruralScen
                                 End If
                             Next
                             If scen.RuralScenario Is Nothing Then
-                                ssMessageBox("Could not find rural scenario '" & urbanname & "' for urban scenario '" & scen.Name & "'", MsgBoxStyle.Exclamation, "Project Let XML")
+                                ssMessageBox("Could not find rural scenario '" & ruralname & "' for urban scenario '" & scen.Name & "'", MsgBoxStyle.Exclamation, "Project Let XML")
                             End If
                         End If
                     Else
                         scen.Urban = False
                         pRuralScenarios.Add(LCase(scen.Name), scen)
                     End If
-                    For Each results In oXmlElement.subElements
-                        If results.tag = "nssregion" Then
+                    For Each subElement In oXmlElement.subElements
+                        If subElement.tag = "nssregion" Then
                             aUserRegion = New userRegion
-                            Dim rname As String = results.AttributeValue("name")
+                            Dim rname As String = subElement.AttributeValue("name")
                             ' This name maps to the first region of the national state, so
                             ' LoadNSSdatabase must have run first.
                             If rname = "National Urban" Then
@@ -288,21 +288,21 @@ Public Class nssProject
                             End If
                             ' Every attribute other than name is used as a key into UserParms,
                             ' matching the NSSName keys that AddScenario writes.
-                            For Each rg In results.AttributeNames 'might be multiple user parms
-                                If LCase(rg) <> "name" Then 'type and id are handled in the class
-                                    aUserRegion.UserParms.ItemByKey(rg).SetValue(results.AttributeValue(rg, 0), State.Metric)
+                            For Each attrName In subElement.AttributeNames 'might be multiple user parms
+                                If LCase(attrName) <> "name" Then 'type and id are handled in the class
+                                    aUserRegion.UserParms.ItemByKey(attrName).SetValue(subElement.AttributeValue(attrName, 0), State.Metric)
                                 End If
                             Next
 
                             scen.UserRegions.Add(aUserRegion.Region.Name, aUserRegion)
                             aUserRegion = Nothing
-                        ElseIf results.tag = "weight" Then
-                            scen.Weight.XML = results.GetString
+                        ElseIf subElement.tag = "weight" Then
+                            scen.Weight.XML = subElement.GetString
                         End If
                     Next
                     scen = Nothing
                 Else
-                    ssMessageBox("Non-scenario '" & resulttype.tag & "' ignored in project.", MsgBoxStyle.OKOnly, "Reading Project")
+                    ssMessageBox("Non-scenario '" & element.tag & "' ignored in project.", MsgBoxStyle.OKOnly, "Reading Project")
                 End If
             Next
 
