@@ -408,7 +408,7 @@ errorhandler:
         Dim aScenario, lScenario As nssScenario
         Dim lString As String
         Dim lpos As Integer
-        Dim lm As Single
+        Dim lRegionArea As Single
 
         retval = ""
         retval &= "National Streamflow Statistics Program" & vbCrLf
@@ -450,7 +450,7 @@ errorhandler:
                         ' The first user parameter is taken to be the region's area. It is saved
                         ' here, replaced by the total area for the estimate, and restored only
                         ' after EstimateString has used it.
-                        lm = CSng(aUserRegion.UserParms(0).GetValue(Metric))
+                        lRegionArea = CSng(aUserRegion.UserParms(0).GetValue(Metric))
                         Call aUserRegion.UserParms(0).SetValue(.GetArea(Metric), Metric)
                         .UserRegions.Add(aUserRegion)
 
@@ -459,7 +459,7 @@ errorhandler:
                         lStr &= BuildEquations(lScenario)
                         lStr &= .EstimateString 'get the scaled values
                         'we are fooling with the area values here, so save some misery and re-set them
-                        Call aUserRegion.UserParms(0).SetValue(lm, Metric)
+                        Call aUserRegion.UserParms(0).SetValue(lRegionArea, Metric)
                         ' Indents every line after the first by four spaces. For example "A" &
                         ' vbCrLf & "B" becomes "A" & vbCrLf & "    B".
                         Do While lStr.Length > 0
@@ -502,13 +502,13 @@ errorhandler:
                     With lScenario
                         .Name &= " - " & aUserRegion.Region.Name
                         .UserRegions.Clear()
-                        lm = CSng(aUserRegion.UserParms(0).GetValue(Metric))
+                        lRegionArea = CSng(aUserRegion.UserParms(0).GetValue(Metric))
                         Call aUserRegion.UserParms(0).SetValue(.GetArea(Metric), Metric)
                         .UserRegions.Add(aUserRegion)
                         lString = "    " & .Name & vbCrLf & vbCrLf
                         lString &= BuildEquations(lScenario)
                         lString &= .EstimateString 'get the scaled values
-                        Call aUserRegion.UserParms(0).SetValue(lm, Metric)
+                        Call aUserRegion.UserParms(0).SetValue(lRegionArea, Metric)
 
                         Do While lString.Length > 0
                             lpos = InStr(lString, vbCrLf)
