@@ -751,15 +751,15 @@ Public Class nssScenario
         Dim lDischarges() As Double
         Dim lWeightedDischarges() As Double
         Dim lPredictionIntervals(,) As Double = New Double(,) {}
-        Dim lTemp() As Double
-        Dim lTemp2() As Double
+        Dim lPredErr() As Double
+        Dim lEstErr() As Double
         Dim lStdErr() As Double
         Dim lStdErrPlus() As Double
         Dim lEquivYears() As Double
         Dim i As Short
         Dim lIntervalString() As String
         Dim lDisString() As String
-        Dim lVariance() As String
+        Dim lErrorString() As String
         Dim lEquivYearsString() As String
         Dim lPredIntsLo() As String = New String() {}
         Dim lPredIntsHi() As String = New String() {}
@@ -815,17 +815,17 @@ Public Class nssScenario
             If ProbEqtn Then
                 lPercentCorrect = PercentCorrect(lDepVars)
             End If
-            lTemp = PredictionError(lPredErrOut, lDepVars)
-            lTemp2 = EstimateError(lEstErrOut, lDepVars)
+            lPredErr = PredictionError(lPredErrOut, lDepVars)
+            lEstErr = EstimateError(lEstErrOut, lDepVars)
             ' Prediction error takes priority over estimate error, which takes priority over
             ' standard error, for the error column.
             If lPredErrOut Then
                 For i = 0 To UBound(lStdErr)
-                    lStdErr(i) = lTemp(i)
+                    lStdErr(i) = lPredErr(i)
                 Next
             ElseIf lEstErrOut Then
                 For i = 0 To UBound(lStdErr)
-                    lStdErr(i) = lTemp2(i)
+                    lStdErr(i) = lEstErr(i)
                 Next
             End If
             If LowFlow Then
@@ -878,7 +878,7 @@ Public Class nssScenario
         lNumIntervals = lDischarges.Length
         ReDim lIntervalString(lNumIntervals - 1)
         ReDim lDisString(lNumIntervals - 1)
-        ReDim lVariance(lNumIntervals - 1)
+        ReDim lErrorString(lNumIntervals - 1)
         If UsePredInts AndAlso Weight.WeightType = 0 Then
             ReDim lPredIntsLo(lNumIntervals - 1)
             ReDim lPredIntsHi(lNumIntervals - 1)
@@ -929,22 +929,22 @@ Public Class nssScenario
 
                     'If StdErr > 4, use 2 sig digits
                     If ProbEqtn Then
-                        lVariance(i) = CStr(SignificantDigits(lPercentCorrect(i), 3)).Replace("NaN", "")
+                        lErrorString(i) = CStr(SignificantDigits(lPercentCorrect(i), 3)).Replace("NaN", "")
                     Else
                         ' A zero or negative error prints blank, except for ROI.
                         If lStdErr(i) <= 0 And Not ROI Then
-                            lVariance(i) = ""
+                            lErrorString(i) = ""
                         Else
                             ' Errors below 5 are taken to be in log units, and the header is
                             ' changed to say so.
                             If lStdErr(i) < 5 And Not (ROI Or ProbEqtn) Then
-                                lVariance(i) = CStr(SignificantDigits(lStdErr(i), 3)).Replace("NaN", "")
+                                lErrorString(i) = CStr(SignificantDigits(lStdErr(i), 3)).Replace("NaN", "")
                                 DescriptorString = ReplaceString(DescriptorString, "Error, %", "Err, log")
                             Else 'std err > 5 or ROI or ProbEqtn
-                                lVariance(i) = CStr(SignificantDigits(lStdErr(i), 2)).Replace("NaN", "")
+                                lErrorString(i) = CStr(SignificantDigits(lStdErr(i), 2)).Replace("NaN", "")
                                 If ROI Then
                                     If lStdErrPlus(i) > 0 Then
-                                        lVariance(i) = "  " & lVariance(i) & "      " & SignificantDigits(lStdErrPlus(i), 2).ToString.Replace("NaN", "")
+                                        lErrorString(i) = "  " & lErrorString(i) & "      " & SignificantDigits(lStdErrPlus(i), 2).ToString.Replace("NaN", "")
                                     End If
                                 End If
                             End If
@@ -990,7 +990,7 @@ Public Class nssScenario
             DecimalAlign(lPredIntsHi, True, True, 9)
         End If
         If Weight.WeightType = 0 Or Weight.WeightType = 2 Then
-            DecimalAlign(lVariance, True, True, 8)
+            DecimalAlign(lErrorString, True, True, 8)
         End If
 
         EstimateString = DescriptorString
@@ -1020,10 +1020,10 @@ Public Class nssScenario
                         If LowFlow AndAlso Project.State.Code = "47" Then
                             EstimateString &= CStr(lDisString(i)) & UnitsString & CStr(lPredIntsLo(i)) & CStr(lPredIntsHi(i))
                         Else
-                            EstimateString &= CStr(lDisString(i)) & UnitsString & CStr(lPredIntsLo(i)) & CStr(lPredIntsHi(i)) & Space(2) & CStr(lVariance(i))
+                            EstimateString &= CStr(lDisString(i)) & UnitsString & CStr(lPredIntsLo(i)) & CStr(lPredIntsHi(i)) & Space(2) & CStr(lErrorString(i))
                         End If
                     Else
-                        EstimateString &= CStr(lDisString(i)) & UnitsString & CStr(lVariance(i))
+                        EstimateString &= CStr(lDisString(i)) & UnitsString & CStr(lErrorString(i))
                     End If
                     If lSomeEquivYears Then
                         EstimateString &= lEquivYearsString(i)
