@@ -1121,8 +1121,8 @@ Public Class nssScenario
         Dim RegionIndex As Integer = -1
         Dim ReturnIndex As Integer = -1
         Dim OutputMetric As Boolean
-        Dim temp0 As Double
-        Dim sx As Double
+        Dim lEquationValue As Double
+        Dim lRegionDischarge As Double
         Dim msg As String
         Dim Stat As String = "Init"
         Dim xMatrix 'VARIANT returned from PopulateMatrix
@@ -1217,7 +1217,7 @@ Public Class nssScenario
                                 IntervalDischarge(ReturnIndex) = pNaN
                             Else
                                 ModelParser = New clsMathParser
-                                temp0 = 0 'an equation that can't be parsed gives 0, so a missing 500-year value is extrapolated
+                                lEquationValue = 0 'an equation that can't be parsed gives 0, so a missing 500-year value is extrapolated
                                 If ModelParser.StoreExpression(CurDepVar.Equation) Then 'Equation could be parsed
                                     If ProbEqtn AndAlso UsePredInts Then
                                         ReDim lX(ModelParser.VarTop)
@@ -1258,12 +1258,12 @@ Public Class nssScenario
                                             End If
                                         End If
                                     Next VarIndex
-                                    temp0 = ModelParser.Eval
+                                    lEquationValue = ModelParser.Eval
                                 ElseIf Len(CurDepVar.Equation) > 0 And InStr(CurDepVar.Name, "500") = 0 Then
                                     'try to get 500 yr value later if not specified
                                     MsgBox("Could not parse: " & CurDepVar.Equation, MsgBoxStyle.OkOnly, "NSS Problem")
                                 End If
-                                sx = temp0
+                                lRegionDischarge = lEquationValue
                                 If ProbEqtn AndAlso UsePredInts Then
                                     ' Row and column 1 of the matrix hold the intercept terms, so
                                     ' variable k uses index k + 1.
@@ -1278,19 +1278,19 @@ Public Class nssScenario
                                 End If
 
                                 Stat = "IntervalDischarge(ReturnIndex) = ..."
-                                IntervalDischarge(ReturnIndex) += (sx * CurRegion.UserParms.Item(0).GetValue(OutputMetric)) / GetArea(OutputMetric)
+                                IntervalDischarge(ReturnIndex) += (lRegionDischarge * CurRegion.UserParms.Item(0).GetValue(OutputMetric)) / GetArea(OutputMetric)
                                 'temporarily compute flows and intervals in original units (metric if metric state)
                                 'thus convert at end of subroutine
                                 If OutputMetric <> Project.Metric And Not ProbEqtn Then
                                     If Project.Metric Then 'need to convert English to Metric
-                                        sx *= 0.028317
+                                        lRegionDischarge *= 0.028317
                                     Else 'need to convert Metric to English
-                                        sx /= 0.028317
+                                        lRegionDischarge /= 0.028317
                                     End If
                                 End If
                                 ' Except for probability equations, per-region discharges are
                                 ' stored in the project's units, and PredInts reads them that way.
-                                CurRegion.Discharges.Add(ReturnIndex, sx)
+                                CurRegion.Discharges.Add(ReturnIndex, lRegionDischarge)
 
                                 ' All regions must share one tDist for the combined interval. Any
                                 ' difference is reported when intervals are computed.
