@@ -597,24 +597,24 @@ Public Class nssScenario
         Return lIntervals
     End Function
 
-    Dim pscenCurRegDisc As List(Of Double)
-    Dim pscenCurRegDiscMetric As Boolean
+    Dim pDischargeCache As List(Of Double)
+    Dim pDischargeCacheMetric As Boolean
     ''' <summary>
     ''' The first call computes and caches all discharges, in the project's units. Later calls read
     ''' that cache, whatever collection they pass, until the project's units change.
     ''' </summary>
     Public Function Discharge(ByVal IntervalIndex As Integer, ByVal aAllReturns As atcCollection) As Double
 
-        If pscenCurRegDisc Is Nothing OrElse pscenCurRegDiscMetric <> Project.Metric Then
-            pscenCurRegDiscMetric = Project.Metric
-            pscenCurRegDisc = New List(Of Double)
-            pscenCurRegDisc.AddRange(Discharges(aAllReturns))
+        If pDischargeCache Is Nothing OrElse pDischargeCacheMetric <> Project.Metric Then
+            pDischargeCacheMetric = Project.Metric
+            pDischargeCache = New List(Of Double)
+            pDischargeCache.AddRange(Discharges(aAllReturns))
         End If
 
         ' An index outside the cached range gives NaN instead of an exception.
-        If IntervalIndex < 0 OrElse Not IntervalIndex < pscenCurRegDisc.Count Then Return pNaN
+        If IntervalIndex < 0 OrElse Not IntervalIndex < pDischargeCache.Count Then Return pNaN
 
-        Return pscenCurRegDisc(IntervalIndex)
+        Return pDischargeCache(IntervalIndex)
     End Function
 
     'Urban scenario no longer accesses current user parms to locate rural scenario
