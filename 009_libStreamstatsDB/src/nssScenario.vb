@@ -1053,9 +1053,9 @@ Public Class nssScenario
     Private Sub GetMatrixBinary(ByVal MatType As Short, ByRef MatVar As Object) '  VARIANT
         Dim FileNum As Integer
         Dim i, j As Integer
-        Dim TempSpot As Integer
-        Dim lWrite As Integer
-        Dim Tempint As Short
+        Dim lValueCount As Integer
+        Dim lValuesRead As Integer
+        Dim lMatrixType As Short
         Dim filename As String 'file name with path
         Dim dimension As Integer 'dimension of matrix
         Dim tempshrt As Short 'short integer in file
@@ -1071,20 +1071,20 @@ Public Class nssScenario
         FileNum = FreeFile ' next file number
 
         FileOpen(FileNum, filename, OpenMode.Binary)
-        FileGet(FileNum, Tempint) 'is matrix single or integer?
-        FileGet(FileNum, TempSpot) 'how many sngs are there?
+        FileGet(FileNum, lMatrixType) 'is matrix single or integer?
+        FileGet(FileNum, lValueCount) 'how many sngs are there?
         FileGet(FileNum, total) 'sum of sngs in file
         ' Count = n(n+1)/2 for an n-by-n matrix. For example, a count of 10 gives Fix(sqrt(20)) -
         ' 1 = 3, which is an upper bound of 3, so the matrix is 4x4.
-        dimension = CInt(Fix(Sqrt(2 * TempSpot)) - 1) 'so dimension = i(i+1)/2 = integer(i + (1/2)^2 - 1/2)
+        dimension = CInt(Fix(Sqrt(2 * lValueCount)) - 1) 'so dimension = i(i+1)/2 = integer(i + (1/2)^2 - 1/2)
         ReDim MatVar(dimension, dimension) 'return uninitialized at this point
 
-        If Tempint = 1 Then 'single precision matrix
+        If lMatrixType = 1 Then 'single precision matrix
             For i = 0 To UBound(MatVar)
                 For j = 0 To i
                     FileGet(FileNum, tempsng)
                     MatVar(i, j) = tempsng 'single to double
-                    lWrite += 1
+                    lValuesRead += 1
                     TestTotal += tempsng
                 Next
             Next
@@ -1093,7 +1093,7 @@ Public Class nssScenario
                 For j = 0 To i
                     FileGet(FileNum, tempshrt)
                     MatVar(i, j) = tempshrt 'integer to double
-                    lWrite += 1
+                    lValuesRead += 1
                     TestTotal += tempshrt
                 Next
             Next
@@ -1101,7 +1101,7 @@ Public Class nssScenario
         FileClose(FileNum)
         ' The upper triangle is mirrored only when both the count and the checksum match.
         ' Otherwise it is left unset.
-        If TempSpot <> lWrite Or Abs(total - TestTotal) > 0.001 Then
+        If lValueCount <> lValuesRead Or Abs(total - TestTotal) > 0.001 Then
             Call ssMessageBox("PROBLEM: read different count or total of values than expected from binary matrix file!", MsgBoxStyle.Exclamation, "NSS")
         Else 'if all read correctly, copy low triangle into upper
             For i = 0 To UBound(MatVar)
