@@ -159,7 +159,6 @@ Public Class nssParameter
     ''' </summary>
     Function Delete() As Boolean
         If ID > 0 Then
-            Dim strQuery As String = "SELECT * FROM Parameters WHERE RegionID=" & Region.ID
             Dim Params As dao.Recordset
             Params = Region.DB.DB.OpenRecordset("Parameters", dao.RecordsetTypeEnum.dbOpenDynaset)
             Try

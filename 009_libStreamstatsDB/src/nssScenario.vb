@@ -749,7 +749,6 @@ Public Class nssScenario
         'return an estimate string to use as the tool-tip/watermark fields
         Dim lDepVars As atcCollection = AllDepVars()
         Dim lDischarges() As Double
-        Dim lWeightedDischarges() As Double
         Dim lPredictionIntervals(,) As Double = New Double(,) {}
         Dim lPredErr() As Double
         Dim lEstErr() As Double

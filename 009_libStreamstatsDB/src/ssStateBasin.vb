@@ -81,14 +81,12 @@ Imports atcUtility
         Dim stns As ssStation
         Dim SQL As String
         Dim ssStnRS As Recordset
-        Dim ssPath As String
 
         ' The collection is replaced before the DB check. With no DB set, callers get an empty
         ' collection and no retry on later reads.
         pStations = New atcCollection
         If pDB Is Nothing Then
-            ssPath = "Cannot read Stations" & vbCr & "DB not set."
-            ssMessageBox(ssPath, vbOKOnly, "NSS")
+            ssMessageBox("Cannot read Stations" & vbCr & "DB not set.", vbOKOnly, "NSS")
         Else
             ' pCode goes in without quotes, so it must hold a number as text. The state filter
             ' uses pDB.State rather than this basin's State. Stations come back ordered by StaID,

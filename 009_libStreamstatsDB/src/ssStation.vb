@@ -193,9 +193,6 @@ Public Class ssStation
         ' "01234567". It is done before any lookup, so the duplicate checks and inserts all see
         ' the padded code.
         If Len(NewValues(2, StaIndex, 0)) = 7 Then NewValues(2, StaIndex, 0) = "0" & NewValues(2, StaIndex, 0)
-        Dim doEd As Boolean = False
-        Dim MyStaId As String = ""
-        Dim MyStaTyp As String = ""
         Dim MyMcd As String = NewValues(2, StaIndex, 11)
         ' rs checks for a STATION row under this object's current ID; the new row is added only
         ' when none exists.
@@ -257,7 +254,6 @@ Public Class ssStation
                             Select Case MyIndex
                                 Case 0 'station code
                                     rsStaID("StaID").Value = NewValue
-                                    MyStaId = NewValue
                                 Case 1 'Agency_cd
                                     rsStaID("Agency_cd").Value = NewValue
                                 Case 2 'station name
@@ -267,7 +263,6 @@ Public Class ssStation
                                     ' stores an empty string.
                                     NewValue = GetStationTypeCode(NewValue)
                                     rsStaID("StationTypeCode").Value = NewValue
-                                    MyStaTyp = NewValue
                                 Case 4 ''regulated state
                                     rsStaID("IsRegulated").Value = NewValue
                                 Case 5 'record interval
@@ -320,7 +315,6 @@ Public Class ssStation
                     Logger.Dbg("Adding:")
                     .Update(UpdateTypeEnum.dbUpdateRegular, False)
                     RecordValues(rsStaID) 'This is just to get the most recent values
-                    doEd = True
                 End If 'rs.RecordCount = 0 end of adding station to STATION
             Finally
                 .Close()
