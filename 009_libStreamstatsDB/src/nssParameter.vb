@@ -2,7 +2,6 @@ Option Strict Off
 Option Explicit On
 Imports MapWinUtility
 Imports atcUtility
-Imports atcControls
 
 ''' <summary>
 ''' A basin parameter of one region, kept as a Parameters row keyed by ParmID. pMin and pMax are
