@@ -53,16 +53,16 @@ Public Class nssParameter
         Dim Params As dao.Recordset
         Dim Result As dao.Recordset
         Dim ID As Integer
-        Dim S As String = GetLabelID(StatLabel, Region.DB)
+        Dim statID As String = GetLabelID(StatLabel, Region.DB)
         ' Only a positive label ID is accepted.
-        If S > 0 Then
+        If statID > 0 Then
             Params = Region.DB.DB.OpenRecordset("Parameters", dao.RecordsetTypeEnum.dbOpenDynaset)
             Try
                 ' FindFirst is skipped on an empty table. RecordCount = 0 is then tested too, so
                 ' NoMatch is not relied on when no search ran.
                 If Params.RecordCount > 0 Then
                     'find the ID of last parameter in region
-                    Params.FindFirst("StatisticLabelID=" & S & " AND RegionID=" & Region.ID)
+                    Params.FindFirst("StatisticLabelID=" & statID & " AND RegionID=" & Region.ID)
                 End If
                 If Params.NoMatch = True Or Params.RecordCount = 0 Then
                     'Add the pCode to the list of parameters for RG.
@@ -85,10 +85,10 @@ Public Class nssParameter
                     Params.AddNew()
                     Params.Fields("Regionid").Value = Region.ID
                     Params.Fields("ParmID").Value = ID
-                    Params.Fields("StatisticLabelID").Value = S
+                    Params.Fields("StatisticLabelID").Value = statID
                     Result = Region.DB.DB.OpenRecordset("STATLABEL", dao.RecordsetTypeEnum.dbOpenDynaset)
                     Try
-                        Result.FindFirst("StatisticLabelID=" & S)
+                        Result.FindFirst("StatisticLabelID=" & statID)
                         ' The Parameter column copies the label text from STATLABEL.
                         Params.Fields("Parameter").Value = Result.Fields("StatisticLabel").Value
                         ' Min, Max and UnitID stay null when the text is not numeric.
@@ -125,20 +125,20 @@ Public Class nssParameter
     ''' with Me.Region's ID.
     ''' </summary>
     Function AddROIUserParm(ByVal Region As nssRegion, ByVal StatLabel As String, ByVal CorrelationType As String, ByVal SimVar As Boolean, ByVal RegVar As Boolean) As Boolean
-        Dim S As String = GetLabelID(StatLabel, Region.DB)
+        Dim statID As String = GetLabelID(StatLabel, Region.DB)
         Dim strQuery As String = "SELECT ROIUserParms.* From ROIUserParms WHERE RegionID=" & Me.Region.ID & ";"
         Dim Params As dao.Recordset
         Params = Region.DB.DB.OpenRecordset(strQuery, dao.RecordsetTypeEnum.dbOpenDynaset)
         Try
             If Params.RecordCount > 0 Then
                 'find record with current region and description
-                Params.FindFirst("StatisticLabelID=" & S)
+                Params.FindFirst("StatisticLabelID=" & statID)
             End If
-            If S > 0 And (Params.NoMatch = True Or Params.RecordCount = 0) Then
+            If statID > 0 And (Params.NoMatch = True Or Params.RecordCount = 0) Then
                 'Add the ROIUserParms record if not already there
                 Params.AddNew()
                 Params.Fields("Regionid").Value = Me.Region.ID
-                Params.Fields("StatisticLabelID").Value = S
+                Params.Fields("StatisticLabelID").Value = statID
                 If IsNumeric(CorrelationType) Then : Params.Fields("PosNegCorrelation").Value = CorrelationType : End If
                 Params.Fields("SimVar").Value = SimVar
                 Params.Fields("RegVar").Value = RegVar
@@ -186,13 +186,13 @@ Public Class nssParameter
             If Params.RecordCount = 0 Then Exit Sub
             Params.MoveLast()
             Params.FindFirst("ParmID=" & ID)
-            Dim S As Integer = GetLabelID(StatLabel, Region.DB)
-            If S <= 0 Then
+            Dim statID As Integer = GetLabelID(StatLabel, Region.DB)
+            If statID <= 0 Then
                 ssMessageBox("Parameter " & StatLabel & " not found on the STATLABEL table." & vbCrLf & _
                              "The parameter was not changed.", vbExclamation, "NSS")
             ElseIf Params.NoMatch = False Then
                 Params.Edit()
-                Params.Fields("StatisticLabelID").Value = S
+                Params.Fields("StatisticLabelID").Value = statID
                 ' Non-numeric Min or Max keeps the stored value.
                 If IsNumeric(Min) Then : Params.Fields("Min").Value = Min : End If
                 If IsNumeric(Max) Then : Params.Fields("Max").Value = Max : End If
