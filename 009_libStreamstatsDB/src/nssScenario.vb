@@ -299,7 +299,7 @@ Public Class nssScenario
             ReDim lStdError(0)
         Else
             ' For weighted estimates the array is left at zeros.
-            If Weight.WeightType > 0 Then
+            If Weight.WeightType > WeightTypes.None Then
                 ReDim lStdError(aAllReturns.Count - 1)
             Else
                 ReDim lStdError(aAllReturns.Count - 1)
@@ -349,7 +349,7 @@ Public Class nssScenario
         Else
             ReDim lPredErr(aAllReturns.Count - 1)
 
-            If Weight.WeightType = 0 Then
+            If Weight.WeightType = WeightTypes.None Then
                 For i = 0 To aAllReturns.Count - 1
                     If aAllReturns.ItemByIndex(i) Then
                         lPredErr(i) = 0
@@ -381,7 +381,7 @@ Public Class nssScenario
         Else
             ReDim lEstErr(aAllReturns.Count - 1)
 
-            If Weight.WeightType = 0 Then
+            If Weight.WeightType = WeightTypes.None Then
                 For i = 0 To aAllReturns.Count - 1
                     If aAllReturns.ItemByIndex(i) Then
                         lEstErr(i) = 0
@@ -835,7 +835,7 @@ Public Class nssScenario
                 DescriptorString = "Statistic"
                 DescriptorString &= Space((19 - Len(UnitsString)) / 2) & UnitsString
             End If
-            If UsePredInts And Weight.WeightType = 0 And Not ParmOutOfRange Then
+            If UsePredInts And Weight.WeightType = WeightTypes.None And Not ParmOutOfRange Then
                 lPredictionIntervals = PredInts(lDepVars)
                 DescriptorString = TempString & "  Pred. Intervals   Standard  Equivalent" & vbCrLf & _
                     DescriptorString & "     Low     High   Error, %  Years"
@@ -851,7 +851,7 @@ Public Class nssScenario
         End If
 
         ' Weight types other than 0 and 2 have no error column.
-        If Weight.WeightType > 0 And Not Weight.WeightType = 2 Then
+        If Weight.WeightType > WeightTypes.None And Not Weight.WeightType = 2 Then
             DescriptorString = ReplaceString(DescriptorString, "Standard  ", "")
             DescriptorString = ReplaceString(DescriptorString, "Error, %  ", "")
         End If
@@ -878,7 +878,7 @@ Public Class nssScenario
         ReDim lIntervalString(lNumIntervals - 1)
         ReDim lDisString(lNumIntervals - 1)
         ReDim lErrorString(lNumIntervals - 1)
-        If UsePredInts AndAlso Weight.WeightType = 0 Then
+        If UsePredInts AndAlso Weight.WeightType = WeightTypes.None Then
             ReDim lPredIntsLo(lNumIntervals - 1)
             ReDim lPredIntsHi(lNumIntervals - 1)
         End If
@@ -921,7 +921,7 @@ Public Class nssScenario
                 'set discharges
                 lDisString(i) = CStr(SignificantDigits(lDischarges(i), 3)).Replace("NaN", "")
                 If ParmOutOfRange = False Then
-                    If UsePredInts AndAlso Weight.WeightType = 0 Then
+                    If UsePredInts AndAlso Weight.WeightType = WeightTypes.None Then
                         lPredIntsLo(i) = CStr(SignificantDigits(lPredictionIntervals(0, i), 3)).Replace("NaN", "")
                         lPredIntsHi(i) = CStr(SignificantDigits(lPredictionIntervals(1, i), 3)).Replace("NaN", "")
                     End If
@@ -984,11 +984,11 @@ Public Class nssScenario
             lDisString(lNumIntervals - 1) = Left(lDisString(lNumIntervals - 1), TempLen) & "*"
         End If
         DecimalAlign(lEquivYearsString, True, True, 10)
-        If UsePredInts AndAlso Weight.WeightType = 0 Then
+        If UsePredInts AndAlso Weight.WeightType = WeightTypes.None Then
             DecimalAlign(lPredIntsLo, True, True, 9)
             DecimalAlign(lPredIntsHi, True, True, 9)
         End If
-        If Weight.WeightType = 0 Or Weight.WeightType = 2 Then
+        If Weight.WeightType = WeightTypes.None Or Weight.WeightType = 2 Then
             DecimalAlign(lErrorString, True, True, 8)
         End If
 
@@ -1015,7 +1015,7 @@ Public Class nssScenario
                     Else
                         UnitsString = ""
                     End If
-                    If UsePredInts AndAlso Weight.WeightType = 0 Then
+                    If UsePredInts AndAlso Weight.WeightType = WeightTypes.None Then
                         If LowFlow AndAlso Project.State.Code = "47" Then
                             EstimateString &= CStr(lDisString(i)) & UnitsString & CStr(lPredIntsLo(i)) & CStr(lPredIntsHi(i))
                         Else

@@ -71,7 +71,7 @@ Public Class nssWeight
             ' Type 0 writes no intervals. Type 2 writes variance where 1 and 3 write years. Only
             ' type 3 carries areagaged.
             Select Case pWeightType
-                Case 0
+                Case WeightTypes.None
                     lStr &= ">"
                 Case 1 : lStr &= ">" & vbCrLf
                     For i = 0 To pIntervalsSet
@@ -99,7 +99,7 @@ Public Class nssWeight
                 X.SetString(aXML)
                 ' A missing type reads as 0, and then any intervals in the text are ignored.
                 pWeightType = X("type", "0")
-                If pWeightType > 0 Then
+                If pWeightType > WeightTypes.None Then
                     If pWeightType = 3 Then
                         pAreaGaged = X("areagaged", "0")
                     End If
@@ -167,7 +167,7 @@ Public Class nssWeight
 
         Try
             Select Case pWeightType
-                Case 0
+                Case WeightTypes.None
                     WeightedEstimate = RegressionFlow
                 Case 1, 2, 3
                     ' The whole list is scanned, so a repeated interval would resolve to its last
