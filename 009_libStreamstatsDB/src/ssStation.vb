@@ -252,35 +252,35 @@ Public Class ssStation
                         NewValue = Trim(NewValues(2, StaIndex, MyIndex))
                         If Len(NewValue) > 0 Then
                             Select Case MyIndex
-                                Case 0 'station code
+                                Case ColIndex.Col0_StaID
                                     rsStaID("StaID").Value = NewValue
-                                Case 1 'Agency_cd
+                                Case ColIndex.Col1_Agency_cd
                                     rsStaID("Agency_cd").Value = NewValue
-                                Case 2 'station name
+                                Case ColIndex.Col2_StationName
                                     rsStaID("StationName").Value = NewValue
-                                Case 3 'station code type
+                                Case ColIndex.Col3_StationTypeCode
                                     ' Accepts either a type name or a type code; an unknown type
                                     ' stores an empty string.
                                     NewValue = GetStationTypeCode(NewValue)
                                     rsStaID("StationTypeCode").Value = NewValue
-                                Case 4 ''regulated state
+                                Case ColIndex.Col4_IsRegulated
                                     rsStaID("IsRegulated").Value = NewValue
-                                Case 5 'record interval
+                                Case ColIndex.Col5_PeriodOfRecord
                                     rsStaID("PeriodOfRecord").Value = NewValue
-                                Case 6 'directions
+                                Case ColIndex.Col6_Directions
                                     rsStaID("Directions").Value = NewValue
 
-                                Case 7 'station remarks
+                                Case ColIndex.Col7_StationRemarks
                                     rsStaID("StationRemarks").Value = NewValue
-                                Case 8 'latitude
+                                Case ColIndex.Col8_Latitude
                                     ' Double.Parse throws on non-numeric text. The exception
                                     ' leaves through Finally, so the pending AddNew is never
                                     ' saved.
                                     rsStaID("Latitude").Value = Double.Parse(NewValue)
-                                Case 9 'longitude
+                                Case ColIndex.Col9_Longitude
                                     rsStaID("Longitude").Value = Double.Parse(NewValue)
 
-                                Case 10 'district code
+                                Case ColIndex.Col10_DistrictCode
                                     'Special processing may be required here for stations as they may be in multiple states
                                     If IsNumeric(NewValue) Then
                                         rsStaID("DistrictCode").Value = NewValue
@@ -290,22 +290,22 @@ Public Class ssStation
                                         rsStaID("DistrictCode").Value = GetStateCode(NewValue)
                                     End If
 
-                                Case 11 'state code
+                                Case ColIndex.Col11_StateCode
                                     'Special processing may be required here for stations as they may be in multiple states
                                     If IsNumeric(NewValue) Then
                                         rsStaID("StateCode").Value = NewValue
                                     Else
                                         rsStaID("StateCode").Value = GetStateCode(NewValue)
                                     End If
-                                Case 12 'county code 12
+                                Case ColIndex.Col12_CountyCode
                                     rsStaID("CountyCode").Value = NewValue
-                                Case 13 'huc 13
+                                Case ColIndex.Col13_HUC
                                     rsStaID("HUC").Value = NewValue
-                                Case 14 'statebasincode 14
+                                Case ColIndex.Col14_StateBasin
                                     rsStaID("StatebasinCode").Value = NewValue
-                                Case 15 'HCDN 15
+                                Case ColIndex.Col15_HCDN2009
                                     rsStaID("HCDN2009").Value = NewValue
-                                Case 16 'StationMD 16
+                                Case ColIndex.Col16_Station_md
                                     ' Only stamped when column 16 is non-empty; the entered text
                                     ' itself is never stored.
                                     rsStaID("Station_md").Value = Date.Now
@@ -482,21 +482,21 @@ PrepSS:
                         MyVal = Trim(NewValues(0, StaIndex, MyFieldIndex))
                         If Not String.IsNullOrEmpty(MyVal) AndAlso Not String.IsNullOrEmpty(NewValue) Then 'this field has been modified
                             Select Case MyFieldIndex
-                                Case 3 'station type code 3
+                                Case ColIndex.Col3_StationTypeCode
                                     NewValue = GetStationTypeCode(NewValue)
-                                Case 10, 11 'district code 10  state code is 11
+                                Case ColIndex.Col10_DistrictCode, ColIndex.Col11_StateCode
                                     'Special processing may be required here for stations as they may be in multiple states
                                     If Not IsNumeric(NewValue) Then
                                         NewValue = GetStateCode(NewValue)
                                     End If
-                                Case 12 'county code 12
-                                Case 16 'StationMD 16
+                                Case ColIndex.Col12_CountyCode
+                                Case ColIndex.Col16_Station_md
                                     ' The entered value is ignored; any non-empty entry in column
                                     ' 16 stamps the current time instead.
                                     NewValue = Date.Now
-                                Case 13 'HUC 13
-                                Case 14 'StateBasin 14
-                                Case 15 'HCDN 15
+                                Case ColIndex.Col13_HUC
+                                Case ColIndex.Col14_StateBasin
+                                Case ColIndex.Col15_HCDN2009
 
                                 Case Else
                                     'NewValue is fine
