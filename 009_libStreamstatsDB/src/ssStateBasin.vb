@@ -78,7 +78,7 @@ Imports atcUtility
 
     ' Methods
     Public Sub PopulateStations()
-        Dim stns As ssStation
+        Dim stn As ssStation
         Dim SQL As String
         Dim ssStnRS As Recordset
 
@@ -95,8 +95,8 @@ Imports atcUtility
                   "[StationState].[StaID]=[STATION].[StaID] WHERE STATION.StateBasinCode=" & pCode & " AND [StationState].[StateCode]='" & Replace(pDB.State.code, "'", "''") & "' ORDER BY STATION.StaID;"
             ssStnRS = pDB.DB.OpenRecordset(SQL, RecordsetTypeEnum.dbOpenForwardOnly)
             Do While Not ssStnRS.EOF
-                stns = New ssStation
-                With stns
+                stn = New ssStation
+                With stn
                     .DB = pDB
                     .Statebasin = Me
                     .Id = ssStnRS.Fields("StaID").Value
@@ -121,8 +121,8 @@ Imports atcUtility
                     .State = State
                     .IsNew = False
                 End With
-                pStations.Add(stns.Id, stns)
-                stns = Nothing
+                pStations.Add(stn.Id, stn)
+                stn = Nothing
                 ssStnRS.MoveNext()
             Loop
             ssStnRS.Close()
