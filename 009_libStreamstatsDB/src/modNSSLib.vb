@@ -189,9 +189,9 @@ Public Module modNSSLib
         ' least nt elements.
         Dim nt As Integer = UBound(Q) : If nt <= 1 Then Exit Function
 
-        Dim xxi As Single = 0
+        Dim intercept As Single = 0
         Dim slope As Single = 0
-        Dim resid2 As Single = 0
+        Dim quadratic As Single = 0
         Dim errflg As Integer
         Dim y As Single() = New Single(nt - 1) {}
         Dim ProbVals As Single()
@@ -215,18 +215,17 @@ Public Module modNSSLib
         ' patched.
         If Q(0) = 0 Then y(0) = CSng(System.Math.Log10(Q(1)))
 
-        ' Quadratic fit of log flow on the normal deviate. resid2 receives the squared-term
-        ' coefficient, not a residual. xxi is the fitted log flow at deviate 0, the exceedance 0.5
-        ' point.
-        slreg2(y, ProbVals, nt, xxi, slope, resid2)
-        Dim z0 As Single = xxi
+        ' Quadratic fit of log flow on the normal deviate. intercept is the fitted log flow at
+        ' deviate 0, the exceedance 0.5 point.
+        slreg2(y, ProbVals, nt, intercept, slope, quadratic)
+        Dim z0 As Single = intercept
         Dim zeta As Double = gausex(0.1F)
         ' These are the fitted log flows at exceedance 0.1 (deviate about 1.28) and, below, at
         ' 0.01 (about 2.33). The rise from 0.1 to 0.01, divided by the rise from 0.5 to 0.1, is
         ' the curvature ratio that hartrg turns into a skew.
-        Dim z1 As Single = CSng(xxi + zeta * (slope + zeta * resid2))
+        Dim z1 As Single = CSng(intercept + zeta * (slope + zeta * quadratic))
         zeta = gausex(0.01F)
-        Dim z499 As Single = CSng(xxi + zeta * (slope + zeta * resid2))
+        Dim z499 As Single = CSng(intercept + zeta * (slope + zeta * quadratic))
 
         Dim zH As Single
         ' When the fitted values at 0.5 and 0.1 coincide, the ratio is undefined. zH = 0 makes
@@ -249,12 +248,12 @@ Public Module modNSSLib
         ' With skew-adjusted deviates the relation is fitted as a straight line. The quadratic
         ' term is therefore cleared before the fit is evaluated at exceedance 0.002 (deviate about
         ' 2.88).
-        slreg(y, zVals, nt, xxi, slope)
+        slreg(y, zVals, nt, intercept, slope)
 
-        resid2 = 0
+        quadratic = 0
         GaussianP = gausex(0.002F)
         Dim xx As Double = wilfrt(zH, GaussianP, errflg)
-        Dim zprob As Single = CSng(xxi + xx * (slope + xx * resid2))
+        Dim zprob As Single = CSng(intercept + xx * (slope + xx * quadratic))
         nss500 = 10 ^ zprob
     End Function
 
@@ -427,12 +426,12 @@ Public Module modNSSLib
         Dim x As Single
         Dim y As Single
         Dim z As Single
-        Dim zx As Single
+        Dim G As Single
 
         Dim gsk As Single
 
         ' The table holds only non-negative skews. The magnitude is looked up, and the sign is
-        ' applied afterwards by negating x and zz.
+        ' applied afterwards by negating x and a.
         gsk = Math.Abs(sku)
 
         'Test for cases when G(zeta_h) is zero.
@@ -443,29 +442,28 @@ Public Module modNSSLib
         End If
 
 
-        Dim zz As Single
-        Dim zy As Single
-        Dim zw As Single
-        ' The outputs map by position: zx = G, zy = h, zz = a, zw = b.
-        Call wilfrs(gsk, zx, zy, zz, zw, errflg)
+        Dim a As Single
+        Dim h As Single
+        Dim b As Single
+        Call wilfrs(gsk, G, h, a, b, errflg)
 
-        x = zx * 0.1666667  ' x is now equal to zh/6, or Wilson-Hilferty's z
+        x = G * 0.1666667   ' x is now equal to zh/6, or Wilson-Hilferty's z
         z = CSng(1.0# - x * x)
 
         ' Negating both mirrors the curve. For negative skew the result is capped above at 2/|sku|
         ' instead of floored below at -2/|sku|.
         If (sku < 0.0#) Then
             x = -x
-            zz = -zz
+            a = -a
         End If
 
         y = z + x * zeta   ' y is equivalent to Wilson-Hilferty's z w/ all scalings
-        If (y < zy) Then
-            y = zy         ' y is set equal to the lower limit zy
+        If (y < h) Then
+            y = h          ' y is set equal to the lower limit h
         End If
         ' The result is a * (y^3 - b), a scaled Wilson-Hilferty cube, with the casts keeping it in
         ' single precision.
-        wilfrt = CSng(zz * CSng(y * y * y - zw))
+        wilfrt = CSng(a * CSng(y * y * y - b))
 
     End Function
 
