@@ -60,7 +60,7 @@ Public Class nssDepVar
                  Optional ByVal XiVectorText As String = "", _
                  Optional ByVal OrderIndex As String = "", _
                  Optional ByVal PercentCorrect As String = "") As Integer
-        Dim found As Integer, ID As Integer
+        Dim newID As Integer, ID As Integer
         Dim DepVars As dao.Recordset
         Dim statID As Integer
 
@@ -137,10 +137,10 @@ Public Class nssDepVar
                     Logger.Dbg("Add:")
                     RecordValues(DepVars)
                     DepVars.Update()
-                    found = ID
+                    newID = ID
                 Else
                     ssMessageBox("'" & Name & "' already exists for " & Region.Name & "." & vbCrLf & "No entry was made.", vbOKOnly, "NSS")
-                    found = -1
+                    newID = -1
                 End If
             Finally
                 DepVars.Close()
@@ -151,10 +151,10 @@ Public Class nssDepVar
                 "Add the new statistic using the Statistic Management tab in the StreamStatsDB program." & vbCrLf &
                 "." & vbCrLf & _
                 "No entry was made.", vbOKOnly, "NSS")
-            found = -1
+            newID = -1
         End If
 
-        Return found
+        Return newID
     End Function
 
     Sub Delete()
