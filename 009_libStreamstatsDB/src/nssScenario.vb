@@ -1017,12 +1017,12 @@ Public Class nssScenario
                     End If
                     If UsePredInts AndAlso Weight.WeightType = WeightTypes.None Then
                         If LowFlow AndAlso Project.State.Code = "47" Then
-                            EstimateString &= CStr(lDisString(i)) & UnitsString & CStr(lPredIntsLo(i)) & CStr(lPredIntsHi(i))
+                            EstimateString &= lDisString(i) & UnitsString & lPredIntsLo(i) & lPredIntsHi(i)
                         Else
-                            EstimateString &= CStr(lDisString(i)) & UnitsString & CStr(lPredIntsLo(i)) & CStr(lPredIntsHi(i)) & Space(2) & CStr(lErrorString(i))
+                            EstimateString &= lDisString(i) & UnitsString & lPredIntsLo(i) & lPredIntsHi(i) & Space(2) & lErrorString(i)
                         End If
                     Else
-                        EstimateString &= CStr(lDisString(i)) & UnitsString & CStr(lErrorString(i))
+                        EstimateString &= lDisString(i) & UnitsString & lErrorString(i)
                     End If
                     If lSomeEquivYears Then
                         EstimateString &= lEquivYearsString(i)
