@@ -769,7 +769,6 @@ Label020:
     'Searches DB!STATLABEL table and returns statisticlabelID
     Public Function GetLabelID(ByRef StatLabel As String, ByRef DB As nssDatabase) As Integer
         Dim rs As DAO.Recordset
-        Dim LabelFound As Boolean
 
         GetLabelID = -1
         ' The Finally below closes the snapshot even when a search fails. Opening it happens
@@ -786,9 +785,7 @@ Label020:
                     .FindFirst("StatisticLabel='" & Replace(StatLabel, "'", "''") & "'")
                 End If
 
-                LabelFound = Not .NoMatch
-
-                If LabelFound Then
+                If Not .NoMatch Then
                     GetLabelID = CInt(.Fields("StatisticLabelID").Value)
                 End If
             Finally
