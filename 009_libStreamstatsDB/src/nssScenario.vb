@@ -658,22 +658,22 @@ Public Class nssScenario
     ''' supplies ExpDA, and the rest are skipped. ROI scenarios return zeros.
     ''' </summary>
     Public Function WeightedDischarges(ByVal aAllReturns As atcCollection) As Double()
-        Dim Discharges() As Double 'unweighted discharges, in pOutputMetric
-        Dim EquivalentYears() As Double 'equivalent years
+        Dim lDischarges() As Double 'unweighted discharges, in the project's units
+        Dim lEquivYears() As Double 'equivalent years
         Dim i As Integer
         Dim DepVarName As String
         Dim lWeightedDischarges(aAllReturns.Count - 1) As Double
 
-        Discharges = Me.Discharges(aAllReturns)
-        EquivalentYears = Me.EquivalentYears(aAllReturns)
+        lDischarges = Me.Discharges(aAllReturns)
+        lEquivYears = Me.EquivalentYears(aAllReturns)
         If Not ROI Then
             For i = 0 To lWeightedDischarges.Length - 1 'Loop through all discharge values
                 DepVarName = aAllReturns.Keys.Item(i)
                 For Each CurRegion As userRegion In UserRegions
                     Dim CurDepVar As nssDepVar = CurRegion.Region.DepVarByName(DepVarName)
                     If Not CurDepVar Is Nothing Then
-                        lWeightedDischarges(i) = Weight.WeightedEstimate(CurDepVar.Name, Discharges(i), _
-                                                                            EquivalentYears(i), GetArea(CurRegion.Region.State.Metric), CurDepVar.ExpDA, Variances(aAllReturns)(i))
+                        lWeightedDischarges(i) = Weight.WeightedEstimate(CurDepVar.Name, lDischarges(i), _
+                                                                            lEquivYears(i), GetArea(CurRegion.Region.State.Metric), CurDepVar.ExpDA, Variances(aAllReturns)(i))
                         Exit For 'all regions should yield the same answer
                     End If
                 Next
