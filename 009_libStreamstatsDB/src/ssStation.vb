@@ -450,7 +450,7 @@ PrepSS:
         Dim strSQL As String
         Dim MyFieldIndex As Integer
         Dim NewValue As String
-        Dim MyVal As String
+        Dim OldValue As String
         Dim doEd As Boolean = False
 
         ' A field counts as changed only when both its old value (plane 0) and its new value
@@ -458,8 +458,8 @@ PrepSS:
         ' that had no old value. Example: old "" with new "1990-2000" is skipped.
         For MyFieldIndex = 1 To UBound(NewValues, 3) 'field 0 is the stationcode
             NewValue = Trim(NewValues(2, StaIndex, MyFieldIndex))
-            MyVal = Trim(NewValues(0, StaIndex, MyFieldIndex))
-            If Not String.IsNullOrEmpty(MyVal) AndAlso Not String.IsNullOrEmpty(NewValue) Then 'this field has been modified
+            OldValue = Trim(NewValues(0, StaIndex, MyFieldIndex))
+            If Not String.IsNullOrEmpty(OldValue) AndAlso Not String.IsNullOrEmpty(NewValue) Then 'this field has been modified
                 doEd = True
                 Exit For
             End If
@@ -479,8 +479,8 @@ PrepSS:
                     doEd = False
                     For MyFieldIndex = 1 To UBound(NewValues, 3) 'field 0 is the stationcode
                         NewValue = Trim(NewValues(2, StaIndex, MyFieldIndex))
-                        MyVal = Trim(NewValues(0, StaIndex, MyFieldIndex))
-                        If Not String.IsNullOrEmpty(MyVal) AndAlso Not String.IsNullOrEmpty(NewValue) Then 'this field has been modified
+                        OldValue = Trim(NewValues(0, StaIndex, MyFieldIndex))
+                        If Not String.IsNullOrEmpty(OldValue) AndAlso Not String.IsNullOrEmpty(NewValue) Then 'this field has been modified
                             Select Case MyFieldIndex
                                 Case ColIndex.Col3_StationTypeCode
                                     NewValue = GetStationTypeCode(NewValue)
