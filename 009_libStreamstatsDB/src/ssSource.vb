@@ -50,7 +50,7 @@ Public Class ssSource
 
         With lDatasourceRS
             Dim i As Integer
-            Dim lLastID As String
+            Dim lNewID As String
             Try
                 If .RecordCount > 0 Then
                     While Not .EOF
@@ -61,29 +61,29 @@ Public Class ssSource
                         .MoveNext()
                     End While
                     'no match, create new
-                    lLastID = .RecordCount
+                    lNewID = .RecordCount
                     ' Scanning to EOF has made RecordCount the full row count. The search starts
                     ' there and steps up until no row holds that ID. Example: five rows with IDs 1
                     ' to 5 try "5", then "6" and use 6.
-                    .FindLast("DataSourceID='" & lLastID & "'")
+                    .FindLast("DataSourceID='" & lNewID & "'")
                     Do Until .NoMatch
                         i += 1
-                        lLastID = lDatasourceRS.RecordCount + i
-                        .FindLast("DataSourceID='" & lLastID & "'")
+                        lNewID = lDatasourceRS.RecordCount + i
+                        .FindLast("DataSourceID='" & lNewID & "'")
                     Loop
                 Else
                     ' An empty table starts at ID 1.
-                    lLastID = 1
+                    lNewID = 1
                 End If
 
                 .AddNew()
-                .Fields("DataSourceID").Value = lLastID
+                .Fields("DataSourceID").Value = lNewID
                 .Fields("Citation").Value = Citation
                 .Fields("CitationURL").Value = CitationURL
                 Logger.Dbg("Add:")
                 RecordValues(lDatasourceRS)
                 .Update()
-                Return lLastID
+                Return lNewID
             Finally
                 .Close()
             End Try

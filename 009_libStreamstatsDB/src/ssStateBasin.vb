@@ -151,7 +151,7 @@ Imports atcUtility
     Public Sub Add(ByVal BasinName As String)
         Dim ssStateBasinRS As Recordset
         Dim SQL As String
-        Dim LastBasinNumber As Integer
+        Dim NewBasinCode As Integer
         Dim i As Integer
 
         SQL = "SELECT * FROM [STATEBASIN] WHERE StateCode='" & Replace(DB.State.code, "'", "''") & "' ORDER BY StateBasinCode"
@@ -163,20 +163,20 @@ Imports atcUtility
             ' 3 is free, so the new code is 3.
             If .RecordCount > 0 Then
                 .MoveLast()
-                LastBasinNumber = .RecordCount
-                .FindLast("StateBasinCode=" & LastBasinNumber)
+                NewBasinCode = .RecordCount
+                .FindLast("StateBasinCode=" & NewBasinCode)
                 While Not .NoMatch
                     i = i + 1
-                    LastBasinNumber = (.RecordCount + i)
-                    .FindLast("StateBasinCode=" & LastBasinNumber)
+                    NewBasinCode = (.RecordCount + i)
+                    .FindLast("StateBasinCode=" & NewBasinCode)
                 End While
             Else
                 ' A state with no basins starts numbering at 1.
-                LastBasinNumber = 1
+                NewBasinCode = 1
             End If
             ' The new code is not copied to this object's code or Name.
             .AddNew()
-            .Fields("StatebasinCode").Value = LastBasinNumber
+            .Fields("StatebasinCode").Value = NewBasinCode
             .Fields("Statebasin").Value = BasinName
             .Fields("StateCode").Value = DB.State.code
             .Update()
