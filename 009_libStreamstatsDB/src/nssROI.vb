@@ -76,11 +76,11 @@ Public Class nssROI
     Private Sub PopulateFlowStats() 'In ROIPeakFlows field
         Dim qry As String
         pFlowStats = New atcUtility.atcCollection
-        Dim s As String
+        Dim statNames As String
         Dim RS As DAO.Recordset
         Dim RSLabels As DAO.Recordset
-        Dim sStat As String
-        Dim stat As ssStatLabel
+        Dim statName As String
+        Dim statLabel As ssStatLabel
 
         ' The empty collection stays cached, so later reads return it without warning again.
         If DB Is Nothing Then ssMessageBox("Cannot read ROIPeakFlows" & vbCr & "DB not set.", MsgBoxStyle.OkOnly, "NSS") : Exit Sub
@@ -91,34 +91,34 @@ Public Class nssROI
 
         Try
             If Not IsDBNull(RS.Fields("ROIPeakFlows").Value) Then 'One string with statnames in it
-                s = RS.Fields("ROIPeakFlows").Value
+                statNames = RS.Fields("ROIPeakFlows").Value
 
                 RSLabels = DB.DB.OpenRecordset("STATLABEL")
                 Try
-                    Dim sStats As String
-                    Do While Not String.IsNullOrEmpty(s.Trim)
-                        ' Each pass takes the next comma-separated name from s. The loop stops
-                        ' once s is blank.
-                        sStat = MapWinUtility.Strings.StrSplit(s, ",", "")
+                    Dim statTypes As String
+                    Do While Not String.IsNullOrEmpty(statNames.Trim)
+                        ' Each pass takes the next comma-separated name from statNames. The loop stops
+                        ' once statNames is blank.
+                        statName = MapWinUtility.Strings.StrSplit(statNames, ",", "")
 
                         ' Codes below 10000 search only PFS. Otherwise the listed types are tried
                         ' in order, and the first type holding the label wins.
                         If CShort(Me.StateCode) < 10000 Then
-                            sStats = "PFS"
+                            statTypes = "PFS"
                         Else
-                            sStats = "LFS,FDS,AFS,SFS,MFS,FPS"
+                            statTypes = "LFS,FDS,AFS,SFS,MFS,FPS"
                         End If
                         Dim found As Boolean = False
                         ' A name found in none of the types is skipped, and the loop ends when
-                        ' sStats runs out.
-                        Do While Not found And sStats.Length > 0
-                            Dim st As String = MapWinUtility.Strings.StrSplit(sStats, ",", "")
+                        ' statTypes runs out.
+                        Do While Not found And statTypes.Length > 0
+                            Dim statType As String = MapWinUtility.Strings.StrSplit(statTypes, ",", "")
                             ' This leaves DB.StatType set to the last type checked.
-                            DB.StatType = DB.StatisticTypes.ItemByKey(st)  'Reload individual stats for each stat type
-                            If DB.StatType.StatLabels.Keys.Contains(sStat) Then  'If StatLabel exists in this stat type
-                                stat = DB.StatType.StatLabels.ItemByKey(sStat)
-                                pFlowStats.Add(stat.Code, stat)
-                                stat = Nothing
+                            DB.StatType = DB.StatisticTypes.ItemByKey(statType)  'Reload individual stats for each stat type
+                            If DB.StatType.StatLabels.Keys.Contains(statName) Then  'If StatLabel exists in this stat type
+                                statLabel = DB.StatType.StatLabels.ItemByKey(statName)
+                                pFlowStats.Add(statLabel.Code, statLabel)
+                                statLabel = Nothing
                                 found = True 'Don't keep looking in other stat types
                             End If
                         Loop
