@@ -1127,7 +1127,7 @@ Public Class nssScenario
         Dim xMatrix 'VARIANT returned from PopulateMatrix
         Dim lVariance As Double
         Dim IntervalDischarge(0) As Double
-        Dim lIntervalDischarge() As Double
+        Dim lRegionROIDischarges() As Double
         Dim lX() As Double = New Double() {}
         Dim ModelParser As clsMathParser
         Dim p As nssParameter
@@ -1136,7 +1136,7 @@ Public Class nssScenario
             pExtrapolated = False 'set again below when this run extrapolates the 500-year value
             If ROI Then
                 ReDim IntervalDischarge(aAllReturns.Count - 1)
-                ReDim lIntervalDischarge(aAllReturns.Count - 1)
+                ReDim lRegionROIDischarges(aAllReturns.Count - 1)
                 OutputMetric = Project.State.Metric
                 RegionIndex = 0
                 For Each CurRegion As userRegion In pUserRegions
@@ -1145,7 +1145,7 @@ Public Class nssScenario
                     ' value is put back afterwards, even if the computation fails.
                     CurRegion.UserParms.Item(0).Setvalue(GetArea(OutputMetric), OutputMetric) 'set drainage area in output units
                     Try
-                        lIntervalDischarge = ComputeROIdischarge(Me, RegionIndex, pSaveEquivYears, pSaveStdError, pSaveStdErrorPlus, pSavePredInts, pZeroAdjusted)
+                        lRegionROIDischarges = ComputeROIdischarge(Me, RegionIndex, pSaveEquivYears, pSaveStdError, pSaveStdErrorPlus, pSavePredInts, pZeroAdjusted)
                     Catch e As Exception
                         msg = e.Message
                         Call ssMessageBox(msg, MsgBoxStyle.OkOnly, "NSS")
@@ -1155,7 +1155,7 @@ Public Class nssScenario
                         If aAllReturns.Item(ReturnIndex) Then
                             ' For example, a region covering 40 of 100 units of area with a
                             ' discharge of 500 adds 200.
-                            IntervalDischarge(ReturnIndex) += lIntervalDischarge(ReturnIndex) * CurRegion.UserParms.Item(0).GetValue(OutputMetric) / GetArea(OutputMetric)
+                            IntervalDischarge(ReturnIndex) += lRegionROIDischarges(ReturnIndex) * CurRegion.UserParms.Item(0).GetValue(OutputMetric) / GetArea(OutputMetric)
                             ' 0.028317 is the factor used here between English and metric flow.
                             ' Saved prediction intervals get the same conversion.
                             If OutputMetric <> Project.Metric Then 'If not same, convert from English to Metric
