@@ -67,7 +67,6 @@ Module wmsnss
         Dim GagedYears As Double
         Dim GagedDischarges() As Double
         Dim ParamValue As Double
-        Dim ArgLength As Short 'length of argument after modeltype
         Dim FileNum As Short
         Dim RegCrippen As Integer
         Dim Index As Integer
@@ -110,9 +109,8 @@ Module wmsnss
         '----------------------------------------------
         ProjectPath = Command()
         ProjectPath = Trim(ProjectPath)
-        ArgLength = Len(ProjectPath)
         ' An empty command line does nothing and shows no message.
-        If ArgLength <> 0 Then
+        If Len(ProjectPath) <> 0 Then
 
             ' Both flags are exactly five characters. The rest is the project path without an
             ' extension; for example, -runp "C:\proj\basin" reads C:\proj\basin.inp and writes
